@@ -1,0 +1,411 @@
+Option Strict Off
+Option Explicit On
+
+Imports System.Runtime.InteropServices
+Imports System.Windows.Forms.Clipboard
+Partial Public Class Reporter
+    ''' <summary>
+    ''' Writes one variable of blk as a CSV line and a sheet row. indVec of 1 or more appends
+    ''' "-index" to the description. Non-zero iShift indents the sheet heading.
+    ''' </summary>
+    Public Sub ParseBlockTableLine(ByRef blk As Object _
+    , ByRef str As String _
+    , ByRef sPortVar As String _
+    , ByRef oFile As Object _
+    , Optional indVec As Integer = -1 _
+    , Optional indGM As Integer = 0 _
+    , Optional sGMVarA As String = "" _
+    , Optional iShift As Integer = 0 _
+    , Optional iCon As Integer = 0)
+
+        Dim vValue
+        Dim sValue As String = ""
+        Dim sUnit As String = ""
+        Dim sDescr As String
+        Dim dblSteamFlow As Double
+        Dim iTempValue As Integer
+        Dim sHeader As String = "***"
+        Dim sHeader2 As String = ""
+        Dim sPrefix As String = ""
+
+        ' sPrefix is always empty here, so sVar is the block path, ".", then the variable name.
+        Dim sVar As String = sPrefix + blk.GetPath + "." + str
+        Dim sPrefixString As String = str + " : "
+
+        Dim sBlockType As String = blk.TypeName
+        ' For an active burner steam inlet, an "Atomization steam" heading line is written before
+        ' its mass flow line. If resolving the variable fails, no heading is written.
+        If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
+            Dim bActive As Boolean = False
+            Try
+                Dim oStream = blk.resolve(str)
+                If oStream.IsActiveVariable Then bActive = True
+            Catch ex As Exception
+            End Try
+            If bActive Then
+                If bYesCsvReport Then
+                    oFile.WriteLine("Atomization steam, ")
+                End If
+                Dim sStreamHeader As String = "Atomization steam"
+                Dim sPortVartmp As String = ""
+                Dim sAtomStream = sPortVartmp + sWS
+                sUnit = sWS + sUnit
+                If bYesExcelReport Then
+                    CreateRow2New(sStreamHeader, sPortVartmp, sUnit, "", 14, 15, 16, 14, 3)
+                End If
+                WriteRow2B3(sStreamHeader, sAtomStream, sUnit, 0)
+            End If
+        End If
+        Dim sPortValue As String = ""
+        Dim bPortVarValueExists As Boolean = False
+        If sBlockType = sGeneralModel Then
+            If GeneralModelDictionary.ContainsKey(sGMVarA) Then
+                Try
+                    Dim oVarGM
+                    Dim sGMVar = GeneralModelDictionary(sGMVarA)
+                    ' Each "(*)" in the mapped path becomes indGM. For example, "P(*).N" with
+                    ' indGM 2 becomes "P(2).N".
+                    sGMVar = Replace(sGMVar, "(*)", indGM.ToString)
+                    oVarGM = blk.resolve(sGMVar)
+                    Dim gmPortValue As Object = oVarGM.value
+                    If TypeOf (gmPortValue) Is String Then
+                        sPortValue = oVarGM.value
+                        If sPortValue = "" Then
+                            sPortValue = PortNameFromVarName(sGMVar)
+                        End If
+                    End If
+                    If TypeOf (gmPortValue) Is Double Then
+                        sPortValue = FormatValue(oVarGM)
+                    End If
+                    ' The flag is also set when the value is neither String nor Double. sPortValue
+                    ' then stays empty, and the later checks skip the suffix.
+                    bPortVarValueExists = True
+                Catch ex As Exception
+                    sPortValue = ""
+                    bPortVarValueExists = False
+                End Try
+            End If
+        End If
+        Try
+            Dim oStream = blk.resolve(str)
+
+            ' Inactive variables write nothing to either report.
+            If oStream.IsActiveVariable Then
+                vValue = oStream.value
+                If TypeOf (vValue) Is String Then
+                    sValue = oStream.value
+                    sDescr = oStream.description
+                    If indVec >= 1 Then
+                        sDescr = sDescr + "-" + indVec.ToString
+                    End If
+                    If sDescr <> "" Then
+                        ' The CSV line separates header and value with ", ", so a comma in the
+                        ' description would add a column.
+                        sDescr = Replace(sDescr, ",", " ")
+                    End If
+                    If bPortVarValueExists And sPortValue <> "" Then
+                        sDescr = sDescr + " (" + sPortValue + ")"
+                    End If
+                    Try
+                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                    Catch ex As Exception
+                        sUnit = ""
+                    End Try
+                    sHeader = ""
+                    sHeader2 = ""
+                    ' In the string branch this override replaces the index and port suffixes. The
+                    ' Double and Integer branches apply it first and keep the suffixes.
+                    If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
+                        sDescr = "Mass flow"
+                    End If
+                    If sDescr <> "" Then
+                        sHeader = sDescr
+                        sHeader2 = sDescr
+                    End If
+                    If sUnit = Nothing Then
+                        sUnit = ""
+                    End If
+                    If bYesUOMCol = False Then
+                        If sUnit <> "" Then
+                            sHeader = sHeader + " (" + sUnit + ")"
+                            sHeader2 = sHeader2 + " (" + sUnit + ")"
+                        End If
+                    End If
+                    ' String values ignore sPortVar; only numeric values get the " : port" part.
+                    sHeader = sHeader + ", " + sValue
+                    sHeader2 = sHeader2
+                End If
+                If TypeOf (vValue) Is Double Then
+                    sDescr = oStream.description
+                    If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
+                        sDescr = "Mass flow"
+                    End If
+                    If indVec >= 1 Then
+                        sDescr = sDescr + "-" + indVec.ToString
+                    End If
+                    If sDescr <> "" Then
+                        sDescr = Replace(sDescr, ",", " ")
+                    End If
+                    If bPortVarValueExists And sPortValue <> "" Then
+                        sDescr = sDescr + " (" + sPortValue + ")"
+                    End If
+                    Try
+                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                    Catch ex As Exception
+                        sUnit = ""
+                    End Try
+                    Try
+                        ' Asks for the value in the current display units to match sUnit. If that
+                        ' call throws, the plain value is used.
+                        dblSteamFlow = oStream.value("CurrentUnits")
+                    Catch ex As Exception
+                        dblSteamFlow = oStream.value
+                    End Try
+                    sValue = FormatValue(dblSteamFlow)
+                    sHeader = sDescr
+                    sHeader2 = sDescr
+                    If sUnit = Nothing Then
+                        sUnit = ""
+                    End If
+                    If bYesUOMCol = False Then
+                        If sUnit <> "" Then
+                            sHeader = sHeader + " (" + sUnit + ")"
+                            sHeader2 = sHeader2 + " (" + sUnit + ")"
+                        End If
+                    End If
+                    If sPortVar = "" Then
+                        sHeader = sHeader + ", " + sValue
+                        sHeader2 = sHeader2
+                    Else
+                        sHeader = sHeader + " : " + sPortVar + ", " + sValue
+                        sHeader2 = sHeader2 + " : " + sPortVar
+                    End If
+                End If
+                If TypeOf (vValue) Is Integer Then
+                    sDescr = oStream.description
+                    If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
+                        sDescr = "Mass flow"
+                    End If
+                    If indVec >= 1 Then
+                        sDescr = sDescr + "-" + indVec.ToString
+                    End If
+                    If sDescr <> "" Then
+                        sDescr = Replace(sDescr, ",", " ")
+                    End If
+                    If bPortVarValueExists And sPortValue <> "" Then
+                        sDescr = sDescr + " (" + sPortValue + ")"
+                    End If
+                    Try
+                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                    Catch ex As Exception
+                        sUnit = ""
+                    End Try
+                    iTempValue = oStream.value
+                    sValue = iTempValue.ToString
+                    sHeader = sDescr
+                    sHeader2 = sDescr
+                    If sUnit = Nothing Then
+                        sUnit = ""
+                    End If
+                    If bYesUOMCol = False Then
+                        If sUnit <> "" Then
+                            sHeader = sHeader + " (" + sUnit + ")"
+                            sHeader2 = sHeader2 + " (" + sUnit + ")"
+                        End If
+                    End If
+                    If sPortVar = "" Then
+                        sHeader = sHeader + ", " + sValue
+                        sHeader2 = sHeader2
+                    Else
+                        sHeader = sHeader + " : " + sPortVar + ", " + sValue
+                        sHeader2 = sHeader2 + " : " + sPortVar
+                    End If
+                End If
+                If sUnit = Nothing Then
+                    sUnit = ""
+                End If
+                If bYesHeadersTransform Then
+                    Dim boolTransformHeader As Boolean
+                    boolTransformHeader = sHeadersList.Contains(sBlockType)
+                    Dim sNewHeader As String = ""
+                    If boolTransformHeader Then
+                        sNewHeader = HeaderString(str, sHeader2)
+                        If sNewHeader <> sHeader2 Then
+                            ' Only the sHeader2 part inside sHeader is replaced, so the trailing
+                            ' ", value" of the CSV line is kept.
+                            sHeader = Replace(sHeader, sHeader2, sNewHeader)
+                            sHeader2 = sNewHeader
+                        End If
+                    End If
+                End If
+                ' The name prefix must come after the header rewrite: it adds another " : ", and
+                ' HeaderString leaves any header with more than one ":" unchanged.
+                If bYesVariableName Then
+                    sHeader = sPrefixString + sHeader
+                    sHeader2 = sPrefixString + sHeader2
+                End If
+                ' The CSV line is written here, before the indent, the iCon change and sWS are
+                ' applied, so those affect only the sheet row.
+                If bYesCsvReport Then
+                    If bYesUOMCol = True Then
+                        sHeader = sHeader + ", " + sUnit
+                    End If
+                    oFile.WriteLine(sHeader)
+                End If
+                If iShift <> 0 Then
+                    sHeader2 = "     " + sHeader2
+                End If
+                ' With iCon set, the value is folded into the heading and the value column is left
+                ' blank.
+                If iCon <> 0 Then
+                    sHeader2 = sHeader2 + ": " + sValue
+                    sValue = ""
+                End If
+                Dim sHeadFlow = sValue + sWS
+                sUnit = sWS + sUnit
+                ' Indents the steam inlet F, T, P and vf rows beneath the "Atomization steam"
+                ' heading.
+                If sBlockType = sBurner And (str = "SteamIn(""SteamIn1"").F" Or str = "SteamIn(""SteamIn1"").T" _
+                        Or str = "SteamIn(""SteamIn1"").P" Or str = "SteamIn(""SteamIn1"").vf") Then
+                    sHeader2 = "     " + sHeader2
+                End If
+                ' The Excel row is created only when no worksheet info is set and bfClsYes is
+                ' False; WriteRow2B3 runs either way.
+                If bYesExcelReport And bfClsYes = False And mclsWorkSheetInfo Is Nothing Then CreateRow2New(sHeader2, sValue, sUnit, sVar, 14, 15, 16, 14, 3)
+                WriteRow2B3(sHeader2, sHeadFlow, sUnit, 0)
+
+            End If
+        Catch ex As Exception
+            ' Any failure for this variable is shown in a message box rather than passed to the
+            ' caller.
+            MsgBox("Unhandled exception: " & ex.Message + " " + str + " in function ParseBlockTableLine, BlockType: " & blk.TypeName)
+        End Try
+    End Sub
+    Function HeaderString(str As String, sVariable As String) As String
+        HeaderString = ""
+        Dim sVarSymbol As String = ":"
+        Dim ind, ind1 As Integer
+        ind = InStr(sVariable, sVarSymbol)
+        ind1 = InStrRev(sVariable, sVarSymbol)
+        ' Only a header with exactly one ":" is rewritten. For example, "Mass flow (kg/s) : S1"
+        ' with an "In(" variable becomes "    From S1 (kg/s)". Text before the first "(" is
+        ' dropped.
+        If (ind > 0) And (ind = ind1) Then
+            Dim sPatternIn As String = "In("
+            Dim sPatternOut As String = "Out("
+            Dim sVar, sTrackName As String
+            Dim lenV As Integer
+            Dim indP1, indP2 As Integer
+            indP1 = InStr(str, sPatternIn)
+            indP2 = InStr(str, sPatternOut)
+            If (indP1 = 0) And (indP2 = 0) Then
+                HeaderString = sVariable
+                GoTo 100
+            End If
+            Dim sPrefix As String = "    From"
+            ' If the variable path has both "In(" and "Out(", "To" wins.
+            If (indP2 > 0) Then
+                sPrefix = "    To"
+            End If
+            sVar = ""
+            sTrackName = ""
+            Dim sStream = ""
+            lenV = Len(sVariable)
+            sStream = Right(sVariable, lenV - ind)
+            sStream = Trim(sStream)
+            sVar = Left(sVariable, ind - 1)
+            sVar = Trim(sVar)
+            Dim lenVar As Integer = Len(sVar)
+            Dim sPattern As String = "("
+            Dim indPat As Integer = InStr(sVar, sPattern)
+            If indPat <> 0 Then
+                sTrackName = Right(sVar, lenVar - indPat + 1)
+                sVar = Left(sVar, indPat - 1)
+                sTrackName = Trim(sTrackName)
+                sVar = Trim(sVar)
+            End If
+            HeaderString = sPrefix + " " + sStream + " " + sTrackName
+        Else
+            HeaderString = CStr(sVariable)
+            GoTo 100
+        End If
+        HeaderString = HeaderString
+100:
+        Return HeaderString
+    End Function
+    ''' <summary>
+    ''' Returns the text between the last "(" and the first "(*)". For example, "A(B(*)).X" gives
+    ''' "B". Returns "" when there is no "(*)" or no "(" before it.
+    ''' </summary>
+    Function GetIndexString(sVarA As String) As String
+        GetIndexString = ""
+        Dim ind As Integer = sVarA.IndexOf("(*)")
+        If ind <> -1 Then
+            Dim sSub As String = Left(sVarA, ind)
+            Dim sPattern As String = "("
+            ' InStrRev with start -1 searches from the end of sSub.
+            Dim indP = InStrRev(sSub, sPattern, -1)
+            If indP = 0 Then
+                GoTo 101
+            End If
+            Dim lenSub As Integer = Len(sSub)
+            GetIndexString = Right(sSub, lenSub - indP)
+            GetIndexString = Trim(GetIndexString)
+        End If
+        GetIndexString = GetIndexString
+101:
+        Return GetIndexString
+    End Function
+    ReadOnly Property GenerationTime() As String
+        Get
+            GenerationTime = ""
+            Dim date1 As DateTime = DateTime.Now
+            GenerationTime = "Generated at " + date1.ToString("HH:mm:ss") + " "
+            ' "M" is the culture's month-day pattern, so the wording depends on the current
+            ' culture.
+            GenerationTime = GenerationTime + "on " + date1.ToString("M") + ", " + date1.ToString("yyyy")
+            Return GenerationTime
+        End Get
+    End Property
+    ''' <summary>
+    ''' Writes one CSV block per flowsheet block, with a blank line between blocks.
+    ''' </summary>
+    Sub GetAllBlocks(ByRef oFile As Object)
+        Dim vBlocks
+        vBlocks = oASF.InvokeLibraryScript("Utilities", "GetBlockNames")
+        Dim blockType
+        Dim sHierarchy As String
+        Dim sShortName As String
+        For Each block As Object In vBlocks
+            ' The block is resolved even when the CSV report is off.
+            blockType = oASF.resolve(block).TypeName
+            sHierarchy = block
+            sShortName = block
+            Dim ind As Integer = sHierarchy.LastIndexOf("."c)
+            ' A name with no dot is a top-level block and is listed under "Flowsheet". "Sub1.B2"
+            ' gives hierarchy "Sub1" and block "B2".
+            If ind = -1 Then
+                sHierarchy = "Flowsheet"
+                sShortName = block
+            Else
+                sHierarchy = sHierarchy.Remove(ind)
+                sShortName = sShortName.Substring(ind + 1)
+            End If
+            If bYesCsvReport Then
+                oFile.WriteLine("Full Block Name: " & block)
+                oFile.WriteLine("Block: " + sShortName)
+                oFile.WriteLine("Hierarchy: " + sHierarchy)
+                oFile.WriteLine("Type: " & blockType)
+                oFile.WriteLine()
+            End If
+        Next
+    End Sub
+    ''' <summary>
+    ''' Writes the XML declaration and opens ss:Workbook with the spreadsheet namespace. The element
+    ''' is left open here.
+    ''' </summary>
+    Sub CreateExcelProcessingInstruction()
+        oExcel.WriteLine("<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>")
+        oExcel.WriteLine("<ss:Workbook xmlns:ss=" & Chr(34) & "urn:schemas-microsoft-com:office:spreadsheet" & Chr(34) & ">")
+    End Sub
+End Class

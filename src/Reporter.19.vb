@@ -1,0 +1,248 @@
+Option Strict Off
+Option Explicit On
+Imports VB = Microsoft.VisualBasic
+
+Partial Public Class Reporter
+    ''' <summary>
+    ''' Writes one worksheet as XML table rows. Columns are block name, hierarchy, to/from, then one
+    ''' column per variable. SL(n) is the indentation prefix and is read up to SL(5), so SL needs at
+    ''' least six entries.
+    ''' </summary>
+    Public Sub CreateWorkSheet()
+
+        Dim LengthOfBlkName As Integer
+        ' These minimums equal the lengths of the default headers "Name" (4), "Hierarchy" (9) and
+        ' "From"/"To" (4), so a column is never narrower than its header.
+        Dim LongestBlkName As Integer = 4
+        Dim LongestHierarchyName As Integer = 9
+        Dim LongestToFromName As Integer = 4
+        Dim nblocks As Integer = mclsWorkSheetInfo.sListOfBlockVarNames.Count
+        Dim ColWidths As New List(Of Integer)
+        Dim BlkName As String = CStr(0)
+        Dim Len As Integer = 0
+        Dim Every As Integer
+        Dim idx As Integer
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockNames
+            Len = GetBlkNameFromFull(BlkName).Length
+            If Len > LongestBlkName Then LongestBlkName = Len
+        Next
+        For Each BlkName In mclsWorkSheetInfo.sListOfHierarchyNames
+            Len = BlkName.Length
+            If Len > LongestHierarchyName Then LongestHierarchyName = Len
+        Next
+        For Each BlkName In mclsWorkSheetInfo.sListOfToFromBlockNames
+            Len = BlkName.Length
+            If Len > LongestToFromName Then LongestToFromName = Len
+        Next
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarNames
+            Len = BlkName.Length
+            ColWidths.Add(Len)
+        Next
+        idx = 0
+        Dim Len2 As Integer = 0
+        ' Units are matched to variable names by position. If there are more units than names,
+        ' ColWidths.Item(idx) throws.
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarCurUnits
+            Len2 = BlkName.Length
+            Len = ColWidths.Item(idx)
+            If Len2 > Len Then ColWidths.Item(idx) = Len2
+            idx = idx + 1
+        Next
+        Dim nCols As Integer = ColWidths.Count
+        Len = 0
+        Every = 7
+        Dim SpaceAdd = 2
+        Dim Widths As New List(Of Integer)
+        Dim CellValues As New List(Of String)
+        ' Each width is (characters + 2) * 7. For example, a 9-character hierarchy gives (9 + 2) *
+        ' 7 = 77.
+        Widths.Add((LongestBlkName + SpaceAdd) * Every)
+        Widths.Add((LongestHierarchyName + SpaceAdd) * Every)
+        Widths.Add((LongestToFromName + SpaceAdd) * Every)
+        ' idx is reused here as the loop variable, so it is reset to 0 before the data rows use it
+        ' as a row counter.
+        For Each idx In ColWidths
+            Widths.Add((idx + SpaceAdd) * Every)
+        Next
+
+        Dim nWidthCols As Integer = Widths.Count
+
+        Dim XMLStyle As Integer = 2
+        Dim Spacer As Integer = 2
+        Dim Charweight As Integer = 0
+        CreateWorkSheetHeader(mclsWorkSheetInfo.sWorkSheetName)
+        oExcel.WriteLine(SL(Spacer) & "<ss:Table>")
+        For Each idx In Widths
+            oExcel.WriteLine(SL(Spacer + 1) & "<ss:Column ss:Width=" & Chr(34) & idx.ToString & Chr(34) & "/>")
+        Next
+        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:Index=" & Chr(34) & "1" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "1" & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & mclsWorkSheetInfo.sWorkSheetName & "</ss:Data>")
+        oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+
+        Charweight = 17
+        ' The cell starts at column 4 and spans columns 4 to 6. msRef is inserted inside the tag,
+        ' so a non-empty msRef has to begin with a space.
+        Dim Index_and_MergeAcross As String = " ss:Index=" & Chr(34) & "4" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "2" & Chr(34) & " "
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell" & Index_and_MergeAcross & "ss:StyleID=" & Chr(34) & Charweight.ToString & Chr(34) & msRef & ">")
+        oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & msCellValBack & "</ss:Data>")
+        oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+        ' An empty row leaves a blank line between the title row and the type row.
+        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+
+        XMLStyle = 13
+
+        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:Index=" & Chr(34) & "1" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "2" & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">Type: " & mclsWorkSheetInfo.sType & "</ss:Data>")
+        oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+
+        XMLStyle = 11
+        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
+        ' MergeAcross 2 from index 1 covers columns 1 to 3. The variable cells that follow have no
+        ' Index, so they fall in column 4 onward and line up with the data.
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:Index=" & Chr(34) & "1" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "2" & Chr(34) & " ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sBlockInfoC & "</ss:Data>")
+        oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarNames
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkName & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+        Next
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+        Dim iHide As Integer = 1
+        ' The variable path row is always written, so the row layout stays the same. When
+        ' bfVariablePathYes is off, the row is only hidden.
+        If bfVariablePathYes Then
+            oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
+        Else
+            oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row ss:Hidden=" & Chr(34) & CStr(iHide) & Chr(34) & ">")
+        End If
+
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:Index=" & Chr(34) & "1" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "2" & Chr(34) & " ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+        oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sVariablePath & "</ss:Data>")
+        oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarNamesOrg
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkName & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+        Next
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+
+
+        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
+
+        CellValues.Add(mclsWorkSheetInfo.sNameC)
+        CellValues.Add(mclsWorkSheetInfo.sHierarchyC)
+        ' When bfToFalseFromTrue is True the third header reads From, otherwise To.
+        If Not mclsWorkSheetInfo.bfToFalseFromTrue Then
+            CellValues.Add(mclsWorkSheetInfo.sToC)
+        Else
+            CellValues.Add(mclsWorkSheetInfo.sFromC)
+        End If
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarCurUnits
+            CellValues.Add(BlkName)
+        Next
+
+        For Each BlkName In CellValues
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkName & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+        Next
+        oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+        XMLStyle = 14
+
+        Dim XMLStyleInt As Integer = 15
+        Dim Valstr As String = ""
+        Dim BlkNameRoot As String = ""
+        Dim intVale As Integer = 0
+        Dim douVal As Double = 0
+        Dim Stringin As String = ""
+        Dim blkvar As String = ""
+        idx = 0
+        ' Hierarchy and to/from names are read by position. Both lists must be at least as long as
+        ' sListOfBlockNames.
+        For Each BlkName In mclsWorkSheetInfo.sListOfBlockNames
+            BlkNameRoot = GetBlkNameFromFull(BlkName)
+            oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkNameRoot & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sListOfHierarchyNames(idx) & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+            oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sListOfToFromBlockNames(idx) & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+            Dim sListOfBlkVarVals As New List(Of String)
+            ' The dictionary is keyed by the full block name, not the root name. A block with no
+            ' entry throws KeyNotFoundException.
+            sListOfBlkVarVals = mclsWorkSheetInfo.BlockNameVarValueDictionary.Item(BlkName)
+            For Each Valstr In sListOfBlkVarVals
+                ' Parsing uses the current culture. Commas are then replaced with periods, so a
+                ' value like "1,5" is written as the number 1.5.
+                If Integer.TryParse(Valstr, intVale) Or Double.TryParse(Valstr, douVal) Then
+                    Stringin = VB.Replace(Valstr, ",", ".")
+                    ' IsDoubleInt selects style 1515 or 15 for the numeric cell.
+                    If IsDoubleInt(Stringin) Then
+                        Dim XMLStyleDouble As Integer = 1515
+                        oExcel.WriteLine(SL(Spacer + 1) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyleDouble.ToString & Chr(34) & ">")
+                    Else
+                        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyleInt.ToString & Chr(34) & ">")
+                    End If
+
+                    oExcel.WriteLine(SL(Spacer + 2) & "<ss:Data ss:Type=" & Chr(34) & "Number" & Chr(34) & ">" & Stringin & "</ss:Data>")
+                    oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+                Else
+                    ' Only this branch escapes the ampersand. Values that reached the numeric
+                    ' branch were parsed as numbers.
+                    Stringin = VB.Replace(Valstr, "&", "&amp;")
+                    oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
+                    oExcel.WriteLine(SL(Spacer + 2) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & Stringin & "</ss:Data>")
+                    oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
+                End If
+            Next
+            oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
+            idx += 1
+            sListOfBlkVarVals = Nothing
+        Next
+        ' Closes the table and the worksheet here, so the header written at the start must leave
+        ' both open.
+        oExcel.WriteLine(SL(Spacer) & "</ss:Table>")
+        oExcel.WriteLine(SL(1) & "</ss:Worksheet>")
+        ColWidths = Nothing
+        Widths = Nothing
+        CellValues = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Holds the input for one worksheet. The block name, hierarchy and to/from lists run parallel
+    ''' by index. The variable name, original name and unit lists also run parallel, one entry per
+    ''' variable column.
+    ''' </summary>
+    Public Class CWorkSheetInfo
+        Public sCase As String = ""
+        Public sWorkSheetName As String = ""
+        Public sType As String = ""
+        Public sBlockInfoC As String = "Block Information"
+        Public sNameC As String = "Name"
+        Public sHierarchyC As String = "Hierarchy"
+        Public sToC As String = "To"
+        Public sFromC As String = "From"
+        Public sVariablePath As String = "Variable Path"
+        Public bfToFalseFromTrue As Boolean = False
+        Public oListOfBlocks As New List(Of Object)
+        Public sListOfBlockNames As New List(Of String)
+        Public sListOfHierarchyNames As New List(Of String)
+        Public sListOfToFromBlockNames As New List(Of String)
+        Public sListOfBlockVarNamesOrg As New List(Of String)
+        Public sListOfBlockVarNames As New List(Of String)
+        Public sListOfBlockVarCurUnits As New List(Of String)
+        Public BlockNameVarValueDictionary As New Dictionary(Of String, List(Of String))
+    End Class
+End Class
