@@ -11,26 +11,6 @@ Imports System.Windows.Forms
 Partial Public Class Reporter
 
     ''' <summary>
-    ''' These category names serve as the keys for CategoryDictionary, ListDictionary and the
-    ''' category tests below. They should hold distinct text.
-    ''' </summary>
-    Public sHeaders, sSteamHeaders, sPowerHeaders, sFuelHeaders,
-        sAirHeaders, sUtilitiesSupplies, sUtilitiesSuppliesSteamWater,
-        sUtilitiesSuppliesFuel, sUtilitiesSuppliesPower, sUtilitiesSuppliesAir,
-        sUtilitiesDemands, sUtilitiesDemandsSteamWater, sUtilitiesDemandsFuel,
-        sUtilitiesDemandsPower, sUtilitiesDemandsAir, sBoilersBurners,
-        sSteamTurbines, sGasTurbines, sDeaerators, sLetdownsDesuperheaters,
-        sPumps, sSwitchableDrives, sHeatExchangers, sSteamFlash, sSteamEjectors,
-        sMultipliers, sEmissions, sPowerModels, sGeneralModels, sCompressors,
-        sSeparators As String
-
-    ''' <summary>
-    ''' CategoryDictionary marks which categories are selected for the report. ListDictionary holds
-    ''' the block names for each category.
-    ''' </summary>
-    Private CategoryDictionary As Dictionary(Of String, Boolean),
-        ListDictionary As Dictionary(Of String, List(Of String))
-    ''' <summary>
     ''' Writes one XML Block for each category flagged True, titled with the category name. It adds
     ''' a CSV heading when CSV output is on and a page marker when pages are on, then writes the
     ''' category's blocks.

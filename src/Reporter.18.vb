@@ -408,4 +408,122 @@ Partial Public Class Reporter
         oExcel.WriteLine("<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>")
         oExcel.WriteLine("<ss:Workbook xmlns:ss=" & Chr(34) & "urn:schemas-microsoft-com:office:spreadsheet" & Chr(34) & ">")
     End Sub
+    ''' <summary>
+    ''' Writes the ss:Styles element with every style number the report uses: 2 sheet title, 11
+    ''' column heading, 13 block line, 14 text, 15 value, 16 unit, 17 link and 1515 number with
+    ''' decimals. Style 0 means no style and has no entry.
+    ''' </summary>
+    Sub CreateExelStyles()
+        oExcel.WriteLine(SL(1) & "<ss:Styles>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""2""><ss:Font ss:Bold=""1"" ss:Size=""14""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""11""><ss:Font ss:Bold=""1""/><ss:Interior ss:Color=""#D9D9D9"" ss:Pattern=""Solid""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""13""><ss:Font ss:Bold=""1""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""14""><ss:Alignment ss:Horizontal=""Left""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""15""><ss:Alignment ss:Horizontal=""Right""/><ss:NumberFormat ss:Format=""0""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""16""><ss:Alignment ss:Horizontal=""Left""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""17""><ss:Font ss:Color=""#0000FF"" ss:Underline=""Single""/></ss:Style>")
+        oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""1515""><ss:Alignment ss:Horizontal=""Right""/><ss:NumberFormat ss:Format=""General""/></ss:Style>")
+        oExcel.WriteLine(SL(1) & "</ss:Styles>")
+    End Sub
+
+    ''' <summary>
+    ''' Opens ss:Worksheet. The caller opens the table and closes both the table and the sheet.
+    ''' </summary>
+    Sub CreateWorkSheetHeader(ByVal sName As String)
+        oExcel.WriteLine(SL(1) & "<ss:Worksheet ss:Name=" & Chr(34) & sName & Chr(34) & ">")
+    End Sub
+
+    Sub CreateTableHeader1(ByVal iW1 As Integer, ByVal n As Integer)
+        CreateTableHeader(n, iW1)
+    End Sub
+
+    Sub CreateTableHeader2(ByVal iW1 As Integer, ByVal iW2 As Integer, ByVal iW3 As Integer, ByVal iW4 As Integer, ByVal n As Integer)
+        CreateTableHeader(n, iW1, iW2, iW3, iW4)
+    End Sub
+
+    Sub CreateTableHeader4(ByVal iW1 As Integer, ByVal iW2 As Integer, ByVal iW3 As Integer, ByVal iW4 As Integer, ByVal iW5 As Integer, ByVal iW6 As Integer, ByVal n As Integer)
+        CreateTableHeader(n, iW1, iW2, iW3, iW4, iW5, iW6)
+    End Sub
+
+    ''' <summary>
+    ''' Opens ss:Table at indentation SL(n), with one ss:Column of each width.
+    ''' </summary>
+    Private Sub CreateTableHeader(ByVal n As Integer, ByVal ParamArray iWidths() As Integer)
+        oExcel.WriteLine(SL(n) & "<ss:Table>")
+        For Each iWidth As Integer In iWidths
+            oExcel.WriteLine(SL(n + 1) & "<ss:Column ss:Width=" & Chr(34) & iWidth.ToString & Chr(34) & "/>")
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The plain rows carry one style on the ss:Row, the New rows one style per cell. n is the
+    ''' indentation of the row in SL. The last text of a New row is the variable path, written only
+    ''' when bfVariablePathYes is set.
+    ''' </summary>
+    Sub CreateRow1(ByVal s1 As String, ByVal iStyle As Integer, ByVal n As Integer)
+        CreateExcelRow(n, iStyle, {s1}, {0}, 1)
+    End Sub
+
+    Sub CreateRow1New(ByVal s1 As String, ByVal iStyle As Integer, ByVal n As Integer)
+        CreateExcelRow(n, 0, {s1}, {iStyle}, 1)
+    End Sub
+
+    ''' <summary>
+    ''' A table-of-contents row: a link to cell A1 of the sheet named sSheetName.
+    ''' </summary>
+    Sub CreateRow1NewLink(ByVal sSheetName As String, ByVal iStyle As Integer, ByVal n As Integer)
+        oExcel.WriteLine(SL(n) & "<ss:Row>")
+        CreateExcelCell(sSheetName, iStyle, n + 1, " ss:HRef=" & Chr(34) & "#'" & sSheetName & "'!A1" & Chr(34))
+        oExcel.WriteLine(SL(n) & "</ss:Row>")
+    End Sub
+
+    ''' <summary>
+    ''' With iLink = 1 the row ends with the msCellValBack link to the table of contents.
+    ''' </summary>
+    Sub CreateRow2(ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal iStyle As Integer, ByVal n As Integer, ByVal iLink As Integer)
+        CreateExcelRow(n, iStyle, {s1, s2, s3}, {0, 0, 0}, 3, iLink = 1)
+    End Sub
+
+    Sub CreateRow2New(ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String,
+                      ByVal iStyle1 As Integer, ByVal iStyle2 As Integer, ByVal iStyle3 As Integer, ByVal iStyle4 As Integer, ByVal n As Integer)
+        CreateExcelRow(n, 0, {s1, s2, s3, s4}, {iStyle1, iStyle2, iStyle3, iStyle4}, If(bfVariablePathYes, 4, 3))
+    End Sub
+
+    ''' <summary>
+    ''' One cell across the first three columns, for the line that names a block.
+    ''' </summary>
+    Sub CreateRow2ANew(ByVal s1 As String, ByVal iStyle As Integer, ByVal n As Integer)
+        oExcel.WriteLine(SL(n) & "<ss:Row>")
+        CreateExcelCell(s1, iStyle, n + 1, " ss:MergeAcross=" & Chr(34) & "2" & Chr(34))
+        oExcel.WriteLine(SL(n) & "</ss:Row>")
+    End Sub
+
+    Sub CreateRow4(ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String, ByVal iStyle As Integer, ByVal n As Integer)
+        CreateExcelRow(n, iStyle, {s1, s2, s3, s4, s5, s6}, {0, 0, 0, 0, 0, 0}, 6)
+    End Sub
+
+    Sub CreateRow4New(ByVal s1 As String, ByVal s2 As String, ByVal s3 As String, ByVal s4 As String, ByVal s5 As String, ByVal s6 As String,
+                      ByVal iStyle1 As Integer, ByVal iStyle2 As Integer, ByVal iStyle3 As Integer, ByVal iStyle4 As Integer, ByVal iStyle5 As Integer, ByVal iStyle6 As Integer, ByVal n As Integer)
+        CreateExcelRow(n, 0, {s1, s2, s3, s4, s5, s6}, {iStyle1, iStyle2, iStyle3, iStyle4, iStyle5, iStyle6}, If(bfVariablePathYes, 6, 5))
+    End Sub
+
+    Private Sub CreateExcelRow(ByVal n As Integer, ByVal iRowStyle As Integer, ByVal sCells() As String, ByVal iStyles() As Integer, ByVal iCells As Integer, Optional ByVal bLinkBack As Boolean = False)
+        If iRowStyle = 0 Then
+            oExcel.WriteLine(SL(n) & "<ss:Row>")
+        Else
+            oExcel.WriteLine(SL(n) & "<ss:Row ss:StyleID=" & Chr(34) & iRowStyle.ToString & Chr(34) & ">")
+        End If
+        For i = 0 To iCells - 1
+            CreateExcelCell(sCells(i), iStyles(i), n + 1)
+        Next
+        If bLinkBack Then CreateExcelCell(msCellValBack, 17, n + 1, msRef)
+        oExcel.WriteLine(SL(n) & "</ss:Row>")
+    End Sub
+
+    Private Sub CreateExcelCell(ByVal sText As String, ByVal iStyle As Integer, ByVal n As Integer, Optional ByVal sAttributes As String = "")
+        If iStyle <> 0 Then sAttributes = sAttributes & " ss:StyleID=" & Chr(34) & iStyle.ToString & Chr(34)
+        oExcel.WriteLine(SL(n) & "<ss:Cell" & sAttributes & ">")
+        oExcel.WriteLine(SL(n + 1) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & System.Security.SecurityElement.Escape(sText) & "</ss:Data>")
+        oExcel.WriteLine(SL(n) & "</ss:Cell>")
+    End Sub
 End Class

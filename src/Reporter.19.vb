@@ -221,6 +221,85 @@ Partial Public Class Reporter
     End Sub
 
     ''' <summary>
+    ''' Drops the worksheet info, so the next sheet is written row by row again.
+    ''' </summary>
+    Public Sub DeletemCWorkSheetInfo()
+        mclsWorkSheetInfo = Nothing
+        bfClsYes = False
+    End Sub
+
+    ''' <summary>
+    ''' Starts the info of a supply or demand sheet, one row per block of type sCase. Its blocks
+    ''' are then collected by GetParseCategoryBlocks3 instead of being written row by row.
+    ''' </summary>
+    Public Sub CreateCWorkSheetInfo(ByVal sWorkSheetName As String, ByVal bfToFalseFromTrue As Boolean, ByVal sCase As String)
+        mclsWorkSheetInfo = New CWorkSheetInfo
+        mclsWorkSheetInfo.sWorkSheetName = sWorkSheetName
+        mclsWorkSheetInfo.bfToFalseFromTrue = bfToFalseFromTrue
+        mclsWorkSheetInfo.sCase = sCase
+        bfClsYes = True
+    End Sub
+
+    ''' <summary>
+    ''' Fills what CreateWorkSheet reads beside the collected blocks: the description and current
+    ''' unit of each variable, read on the first block; for each block, the block at the other end
+    ''' of its stream (To for a supply, From for a demand); and each block's values.
+    ''' </summary>
+    Public Sub GetWorkSheetData()
+        Dim oVar As Object
+        AllFullStreamNames = GetAllSFullStreamNames()
+        Call GetAllFullStreamNamesAndStreamObjDictionary()
+        With mclsWorkSheetInfo
+            For Each sName As String In .sListOfBlockVarNamesOrg
+                oVar = .oListOfBlocks(0).resolve(sName)
+                .sListOfBlockVarNames.Add(oVar.description)
+                .sListOfBlockVarCurUnits.Add(oVar.Units("CurrentUnits"))
+            Next
+            For Each oBlock As Object In .oListOfBlocks
+                Dim sBlockName As String = oBlock.GetPath
+                Dim sHier As String = sBlockName.Substring(0, Math.Max(sBlockName.LastIndexOf("."c), 0))
+                Dim sToFrom As String = ""
+                ' A supply feeds the input end of its stream, a demand is fed by the output end.
+                For Each oStreamPair As KeyValuePair(Of String, Object) In FullStremNameToStreamObjDictionary
+                    Dim oStream As Object = oStreamPair.Value
+                    Dim oEnd As Object = If(.bfToFalseFromTrue, If(oStream.OutputConnected, oStream.OutputBlockPort, Nothing), If(oStream.InputConnected, oStream.InputBlockPort, Nothing))
+                    If Not oEnd Is Nothing AndAlso oEnd.Parent.GetPath = sBlockName Then
+                        sToFrom = GetPortName(oStreamPair.Key, sBlockName, sHier)
+                        Exit For
+                    End If
+                Next
+                .sListOfToFromBlockNames.Add(sToFrom)
+
+                Dim sValues As New List(Of String)
+                For Each sName As String In .sListOfBlockVarNamesOrg
+                    Dim vValue As Object = oBlock.resolve(sName).value("CurrentUnits")
+                    If TypeOf vValue Is Double Then
+                        sValues.Add(FormatValue(vValue))
+                    Else
+                        sValues.Add(CStr(vValue))
+                    End If
+                Next
+                .BlockNameVarValueDictionary.Add(sBlockName, sValues)
+            Next
+        End With
+    End Sub
+
+    ''' <summary>
+    ''' The block's own name, after the last dot of its full name.
+    ''' </summary>
+    Function GetBlkNameFromFull(ByVal sFullName As String) As String
+        Return sFullName.Substring(sFullName.LastIndexOf("."c) + 1)
+    End Function
+
+    ''' <summary>
+    ''' True for a number with decimals, False for a whole number. The text uses "." as separator.
+    ''' </summary>
+    Function IsDoubleInt(ByVal sValue As String) As Boolean
+        Dim dValue As Double
+        Return Double.TryParse(sValue, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, dValue) AndAlso dValue <> Math.Truncate(dValue)
+    End Function
+
+    ''' <summary>
     ''' Holds the input for one worksheet. The block name, hierarchy and to/from lists run parallel
     ''' by index. The variable name, original name and unit lists also run parallel, one entry per
     ''' variable column.

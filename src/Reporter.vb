@@ -11,36 +11,6 @@ Partial Public Class Reporter
     Private oFlow As Object
     Private InternalVersion As String
     Private oGlobal As Object
-    Public sSteamHeaders As String
-    Public sPowerHeaders As String
-    Public sFuelHeaders As String
-    Public sAirHeaders As String
-    Public sUtilitiesSupplies As String
-    Public sUtilitiesSuppliesSteamWater As String
-    Public sUtilitiesSuppliesFuel As String
-    Public sUtilitiesSuppliesPower As String
-    Public sUtilitiesSuppliesAir As String
-    Public sUtilitiesDemands As String
-    Public sUtilitiesDemandsSteamWater As String
-    Public sUtilitiesDemandsFuel As String
-    Public sUtilitiesDemandsPower As String
-    Public sUtilitiesDemandsAir As String
-    Public sBoilersBurners As String
-    Public sSteamTurbines As String
-    Public sGasTurbines As String
-    Public sDeaerators As String
-    Public sLetdownsDesuperheaters As String
-    Public sPumps As String
-    Public sSwitchableDrives As String
-    Public sHeatExchangers As String
-    Public sSteamFlash As String
-    Public sSteamEjectors As String
-    Public sMultipliers As String
-    Public sEmissions As String
-    Public sPowerModels As String
-    Public sGeneralModels As String
-    Public sCompressors As String
-    Public sSeparators As String
     Public AllFullBlockNamesByScript As Object
     Private fsoXml As Object
     Private oXml As Object
