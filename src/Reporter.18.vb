@@ -408,6 +408,7 @@ Partial Public Class Reporter
         oExcel.WriteLine("<?xml version=" & Chr(34) & "1.0" & Chr(34) & "?>")
         oExcel.WriteLine("<ss:Workbook xmlns:ss=" & Chr(34) & "urn:schemas-microsoft-com:office:spreadsheet" & Chr(34) & ">")
     End Sub
+
     ''' <summary>
     ''' Writes the ss:Styles element with every style number the report uses: 2 sheet title, 11
     ''' column heading, 13 block line, 14 text, 15 value, 16 unit, 17 link and 1515 number with

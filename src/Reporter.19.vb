@@ -255,8 +255,9 @@ Partial Public Class Reporter
                 .sListOfBlockVarNames.Add(oVar.description)
                 .sListOfBlockVarCurUnits.Add(oVar.Units("CurrentUnits"))
             Next
-            For Each oBlock As Object In .oListOfBlocks
-                Dim sBlockName As String = oBlock.GetPath
+            For idx = 0 To .oListOfBlocks.Count - 1
+                Dim oBlock As Object = .oListOfBlocks(idx)
+                Dim sBlockName As String = .sListOfBlockNames(idx)
                 Dim sHier As String = sBlockName.Substring(0, Math.Max(sBlockName.LastIndexOf("."c), 0))
                 Dim sToFrom As String = ""
                 ' A supply feeds the input end of its stream, a demand is fed by the output end.
