@@ -1,7 +1,7 @@
 <?xml version="1.0" encoding="utf-8"?>
 <!-- Turns the report XML that Reporter.CreateReport writes into the HTML page. -->
 <xsl:stylesheet version="1.0" xmlns:xsl="http://www.w3.org/1999/XSL/Transform">
-  <xsl:output method="html" indent="yes" />
+  <xsl:output method="html" indent="no" />
 
   <xsl:template match="/Report">
     <html>
