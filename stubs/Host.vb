@@ -115,7 +115,7 @@ Namespace AspenCustomModelerLibrary
             If Variables.ContainsKey(path) Then Return Variables(path)
             If mPorts.ContainsKey(path) Then Return mPorts(path)
             ' Port("P1").Connection("S1").F is the variable F of stream S1 on that port.
-            Dim m As Match = Regex.Match(path, "^(.+?)\.Connection\(""([^""]*)""\)\.(.+)$")
+            Dim m As Match = Regex.Match(path, "^(.+?)\.Connection\(""([^""]*)""\)\.(.+)$", RegexOptions.IgnoreCase)
             If m.Success AndAlso mPorts.ContainsKey(m.Groups(1).Value) Then
                 For Each s As Stream In mPorts(m.Groups(1).Value).Streams
                     If String.Equals(s.Name, m.Groups(2).Value, StringComparison.OrdinalIgnoreCase) Then Return s.resolve(m.Groups(3).Value)
