@@ -61,7 +61,7 @@ Namespace AspenCustomModelerLibrary
         Public MustOverride Function GetPath() As String
         Public MustOverride Function IsKindOf(kind As String) As Boolean
 
-        ''' <summary>Finds a variable, port, block or stream by path, whatever its case; raises otherwise.</summary>
+        ''' <summary>Finds a variable by path, whatever its case; raises otherwise. Blocks also find ports, blocks and streams.</summary>
         Public Overridable Function resolve(path As String) As Object
             Dim found As Variable = Nothing
             If Variables.TryGetValue(path, found) Then Return found
