@@ -36,7 +36,8 @@ Namespace AspenCustomModelerLibrary
 
     Public Class AspenModelerSimulation
         Public ReadOnly Property Flowsheet As Flowsheet
-        Public ReadOnly Property Path As String
+        ''' <summary>The model's folder; "" for a simulation that was never saved.</summary>
+        Public Property Path As String
 
         Friend Sub New(flowsheet As Flowsheet, path As String)
             Me.Flowsheet = flowsheet
@@ -254,11 +255,9 @@ Namespace AspenCustomModelerLibrary
     End Class
 
     ''' <summary>
-    ''' A variable with one value, in its current units. It converts to that value where the
-    ''' caller converts the object itself.
+    ''' A variable with one value, in its current units.
     ''' </summary>
     Public Class Variable
-        Implements IConvertible
         Private ReadOnly mValue As Object
         Private ReadOnly mUnits As String
         Public ReadOnly Property description As String
@@ -299,64 +298,6 @@ Namespace AspenCustomModelerLibrary
                 Return mUnits
             End Get
         End Property
-
-        Private ReadOnly Property Convertible As IConvertible
-            Get
-                Return DirectCast(mValue, IConvertible)
-            End Get
-        End Property
-
-        Public Function GetTypeCode() As TypeCode Implements IConvertible.GetTypeCode
-            Return Convertible.GetTypeCode()
-        End Function
-        Public Function ToBoolean(provider As IFormatProvider) As Boolean Implements IConvertible.ToBoolean
-            Return Convertible.ToBoolean(provider)
-        End Function
-        Public Function ToChar(provider As IFormatProvider) As Char Implements IConvertible.ToChar
-            Return Convertible.ToChar(provider)
-        End Function
-        Public Function ToSByte(provider As IFormatProvider) As SByte Implements IConvertible.ToSByte
-            Return Convertible.ToSByte(provider)
-        End Function
-        Public Function ToByte(provider As IFormatProvider) As Byte Implements IConvertible.ToByte
-            Return Convertible.ToByte(provider)
-        End Function
-        Public Function ToInt16(provider As IFormatProvider) As Short Implements IConvertible.ToInt16
-            Return Convertible.ToInt16(provider)
-        End Function
-        Public Function ToUInt16(provider As IFormatProvider) As UShort Implements IConvertible.ToUInt16
-            Return Convertible.ToUInt16(provider)
-        End Function
-        Public Function ToInt32(provider As IFormatProvider) As Integer Implements IConvertible.ToInt32
-            Return Convertible.ToInt32(provider)
-        End Function
-        Public Function ToUInt32(provider As IFormatProvider) As UInteger Implements IConvertible.ToUInt32
-            Return Convertible.ToUInt32(provider)
-        End Function
-        Public Function ToInt64(provider As IFormatProvider) As Long Implements IConvertible.ToInt64
-            Return Convertible.ToInt64(provider)
-        End Function
-        Public Function ToUInt64(provider As IFormatProvider) As ULong Implements IConvertible.ToUInt64
-            Return Convertible.ToUInt64(provider)
-        End Function
-        Public Function ToSingle(provider As IFormatProvider) As Single Implements IConvertible.ToSingle
-            Return Convertible.ToSingle(provider)
-        End Function
-        Public Function ToDouble(provider As IFormatProvider) As Double Implements IConvertible.ToDouble
-            Return Convertible.ToDouble(provider)
-        End Function
-        Public Function ToDecimal(provider As IFormatProvider) As Decimal Implements IConvertible.ToDecimal
-            Return Convertible.ToDecimal(provider)
-        End Function
-        Public Function ToDateTime(provider As IFormatProvider) As Date Implements IConvertible.ToDateTime
-            Return Convertible.ToDateTime(provider)
-        End Function
-        Public Overloads Function ToString(provider As IFormatProvider) As String Implements IConvertible.ToString
-            Return Convertible.ToString(provider)
-        End Function
-        Public Function ToType(conversionType As Type, provider As IFormatProvider) As Object Implements IConvertible.ToType
-            Return Convertible.ToType(conversionType, provider)
-        End Function
     End Class
 
 End Namespace
