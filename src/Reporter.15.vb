@@ -148,12 +148,12 @@ Partial Public Class Reporter
                                 End If
                             End If
 
-                            Dim lstVar As List(Of String)
+                            Dim lstVar As New List(Of String)
                             Try
                                 lstVar = ModelVarDictionary(sModelType)
                             Catch ex As Exception
-                                ' Execution continues after the message. lstBlockVars is read
-                                ' again from the same dictionary below, outside any Try.
+                                ' Execution continues after the message, with no variables for
+                                ' this type.
                                 Dim sMsg As String = ex.Message + " In function GetParseCategoryBlocks, ModelVarDictionary BlockType: " + sModelType
                                 MsgBox("Unhandled exception: " + sMsg)
                             End Try
@@ -174,7 +174,7 @@ Partial Public Class Reporter
                             ' enabled.
                             WriteRow2B3(msTitleVariable, sRowValue, msUnit, 0)
                             Dim lstBlockVars As List(Of String)
-                            lstBlockVars = ModelVarDictionary(sModelType)
+                            lstBlockVars = lstVar
                             If (bfClsYes = True And Not mclsWorkSheetInfo Is Nothing) Then
                                 ' Active variable names are taken once per worksheet, from the
                                 ' first block of this type that reaches here. Later blocks of the

@@ -63,8 +63,8 @@ Partial Public Class Reporter
                 Try
                     Dim oVarGM
                     Dim sGMVar = GeneralModelDictionary(sGMVarA)
-                    ' Each "(*)" in the mapped path becomes indGM. For example, "P(*).N" with
-                    ' indGM 2 becomes "P(2).N".
+                    ' Each "(*)" in the mapped path becomes indGM. For example,
+                    ' SteamOutNotes("SteamOut(*)") with indGM 2 becomes SteamOutNotes("SteamOut2").
                     sGMVar = Replace(sGMVar, "(*)", indGM.ToString)
                     oVarGM = blk.resolve(sGMVar)
                     Dim gmPortValue As Object = oVarGM.value
@@ -75,7 +75,7 @@ Partial Public Class Reporter
                         End If
                     End If
                     If TypeOf (gmPortValue) Is Double Then
-                        sPortValue = FormatValue(oVarGM)
+                        sPortValue = FormatValue(oVarGM.value)
                     End If
                     ' The flag is also set when the value is neither String nor Double. sPortValue
                     ' then stays empty, and the later checks skip the suffix.

@@ -110,7 +110,7 @@ Partial Public Class Reporter
 
         For Each BlkName In mclsWorkSheetInfo.sListOfBlockVarNames
             oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
-            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkName & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & System.Security.SecurityElement.Escape(BlkName) & "</ss:Data>")
             oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
         Next
         oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
@@ -151,7 +151,7 @@ Partial Public Class Reporter
 
         For Each BlkName In CellValues
             oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
-            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkName & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & System.Security.SecurityElement.Escape(BlkName) & "</ss:Data>")
             oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
         Next
         oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")
@@ -171,23 +171,25 @@ Partial Public Class Reporter
             BlkNameRoot = GetBlkNameFromFull(BlkName)
             oExcel.WriteLine(SL(Spacer + 1) & "<ss:Row>")
             oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
-            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & BlkNameRoot & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & System.Security.SecurityElement.Escape(BlkNameRoot) & "</ss:Data>")
             oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
             oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
-            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sListOfHierarchyNames(idx) & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & System.Security.SecurityElement.Escape(mclsWorkSheetInfo.sListOfHierarchyNames(idx)) & "</ss:Data>")
             oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
             oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
-            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & mclsWorkSheetInfo.sListOfToFromBlockNames(idx) & "</ss:Data>")
+            oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & " >" & System.Security.SecurityElement.Escape(mclsWorkSheetInfo.sListOfToFromBlockNames(idx)) & "</ss:Data>")
             oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
             Dim sListOfBlkVarVals As New List(Of String)
             ' The dictionary is keyed by the full block name, not the root name. A block with no
             ' entry throws KeyNotFoundException.
             sListOfBlkVarVals = mclsWorkSheetInfo.BlockNameVarValueDictionary.Item(BlkName)
             For Each Valstr In sListOfBlkVarVals
-                ' Parsing uses the current culture. Commas are then replaced with periods, so a
-                ' value like "1,5" is written as the number 1.5.
-                If Integer.TryParse(Valstr, intVale) Or Double.TryParse(Valstr, douVal) Then
-                    Stringin = VB.Replace(Valstr, ",", ".")
+                ' Parsing uses the current culture. Its group separators are then dropped and its
+                ' decimal separator becomes a period, so "1,5" where the comma is the decimal
+                ' separator is written as 1.5, and "1,234" where it groups thousands as 1234. NaN
+                ' and infinity are written as text.
+                If (Integer.TryParse(Valstr, intVale) Or Double.TryParse(Valstr, douVal)) AndAlso Not (Double.IsNaN(douVal) OrElse Double.IsInfinity(douVal)) Then
+                    Stringin = VB.Replace(VB.Replace(Valstr, Globalization.NumberFormatInfo.CurrentInfo.NumberGroupSeparator, ""), Globalization.NumberFormatInfo.CurrentInfo.NumberDecimalSeparator, ".")
                     ' IsDoubleInt selects style 1515 or 15 for the numeric cell.
                     If IsDoubleInt(Stringin) Then
                         Dim XMLStyleDouble As Integer = 1515
@@ -199,9 +201,9 @@ Partial Public Class Reporter
                     oExcel.WriteLine(SL(Spacer + 2) & "<ss:Data ss:Type=" & Chr(34) & "Number" & Chr(34) & ">" & Stringin & "</ss:Data>")
                     oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
                 Else
-                    ' Only this branch escapes the ampersand. Values that reached the numeric
-                    ' branch were parsed as numbers.
-                    Stringin = VB.Replace(Valstr, "&", "&amp;")
+                    ' Values that reached the numeric branch were parsed as numbers, so only text
+                    ' needs escaping.
+                    Stringin = System.Security.SecurityElement.Escape(Valstr)
                     oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell ss:StyleID=" & Chr(34) & XMLStyle.ToString & Chr(34) & ">")
                     oExcel.WriteLine(SL(Spacer + 2) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & Stringin & "</ss:Data>")
                     oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
@@ -263,6 +265,7 @@ Partial Public Class Reporter
                 ' A supply feeds the input end of its stream, a demand is fed by the output end.
                 For Each oStreamPair As KeyValuePair(Of String, Object) In FullStremNameToStreamObjDictionary
                     Dim oStream As Object = oStreamPair.Value
+                    If oStream Is Nothing Then Continue For
                     Dim oEnd As Object = If(.bfToFalseFromTrue, If(oStream.OutputConnected, oStream.OutputBlockPort, Nothing), If(oStream.InputConnected, oStream.InputBlockPort, Nothing))
                     If Not oEnd Is Nothing AndAlso oEnd.Parent.GetPath = sBlockName Then
                         sToFrom = GetPortName(oStreamPair.Key, sBlockName, sHier)

@@ -45,11 +45,13 @@ Partial Public Class Reporter
             Try
                 StreamObjk = oASF.resolve(FullStreamName)
             Catch ex As Exception
+                StreamObjk = Nothing
                 Dim msg As String = ex.Message & " in function GetAllFullStreamNamesAndStreamObjDictionary, FullStreamName: " _
                                        & FullStreamName
                 MsgBox("Unhandled exception: " & msg)
             End Try
-            ' A repeated stream name makes Add throw here as well.
+            ' A name that does not resolve gets Nothing. A repeated stream name makes Add throw
+            ' here as well.
             FullStremNameToStreamObjDictionary.Add(FullStreamName, StreamObjk)
         Next
     End Sub

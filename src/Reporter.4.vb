@@ -101,7 +101,11 @@ Partial Public Class Reporter
         #Region "Create Report Files for CSV"
         If bYesCsvReport Then
             fsoCsv = CreateObject("Scripting.FileSystemObject")
-            scsvFile = Application.Simulation.Path & "\" & sfReportCSV
+            If Application.Simulation.Path <> "" Then
+                scsvFile = Application.Simulation.Path & "\" & sfReportCSV
+            Else
+                scsvFile = Application.WorkingFolder & "\" & sfReportCSV
+            End If
             e = fsoCsv.CreateTextFile(scsvFile, True)
         End If
 
@@ -213,7 +217,7 @@ Partial Public Class Reporter
             e.WriteLine("Notes: " & sNotes)
             e.WriteLine()
         End If
-        oXml.WriteLine(sW9 & "<Notes>" & "Notes: " & sNotes & "</Notes>")
+        oXml.WriteLine(sW9 & "<Notes>" & "Notes: " & Replace(sNotes, "<", "&lt;") & "</Notes>")
         sNoteLine = "Notes: " & sNotes
         If bYesExcelReport Then
             'Title
@@ -293,8 +297,9 @@ Partial Public Class Reporter
 
         fsoExcel = Nothing
 
-        ' Reading the created xml file, replacing & with &amp; which is a supported html entity
-        File.WriteAllText(sXMLFile, File.ReadAllText(sXMLFile).Replace("&", "&amp;"))
+        ' Reading the created xml file, replacing & with &amp; which is a supported html entity,
+        ' except in the &lt; written for a less-than sign in the text
+        File.WriteAllText(sXMLFile, Text.RegularExpressions.Regex.Replace(File.ReadAllText(sXMLFile), "&(?!lt;)", "&amp;"))
         ' ------------------- Creating html file --------------------------
         Dim writer As StringWriter
         Dim myXslTrans As XslCompiledTransform

@@ -50,10 +50,11 @@ Partial Public Class Reporter
                                     For iEx = 1 To iCount
                                         Dim sVar As String = Replace(varAux2, "(*)", iEx.ToString)
                                         ' Elements that fail to resolve or are not active are
-                                        ' skipped silently.
+                                        ' skipped silently. The first fixed element is enough.
                                         Try
                                             If oModelObj.resolve(sVar).IsActiveVariable Then
                                                 bYes = GetFixed(oModelObj, sVar)
+                                                If bYes Then Exit For
                                             End If
                                         Catch ex As Exception
 
@@ -261,10 +262,10 @@ Partial Public Class Reporter
         oXml.WriteLine(sW12 + "<Row>")
         oXml.WriteLine(sW15 + "<Column>" + sProcessType + "</Column>")
         oXml.WriteLine(sW15 + "<Column>" + sModel + "</Column>")
-        oXml.WriteLine(sW15 + "<Column>" + sVariable + "</Column>")
+        oXml.WriteLine(sW15 + "<Column>" + Replace(sVariable, "<", "&lt;") + "</Column>")
         ' bValue="1" marks the value column. The unit column is written only when bYesUOMCol is
         ' True, so every row of a table must use the same setting.
-        oXml.WriteLine(sW15 + "<Column bValue=""1"">" + sValue + "</Column>")
+        oXml.WriteLine(sW15 + "<Column bValue=""1"">" + Replace(sValue, "<", "&lt;") + "</Column>")
         If bYesUOMCol = True Then
             oXml.WriteLine(sW15 + "<Column>" + sUnit + "</Column>")
         End If
@@ -341,8 +342,8 @@ Partial Public Class Reporter
             End If
         End If
         oXml.WriteLine(sW12 + "<Row>")
-        oXml.WriteLine(sW15 + "<Column>" + sVariable + "</Column>")
-        oXml.WriteLine(sW15 + "<Column bValue=""1"">" + sValue + "</Column>")
+        oXml.WriteLine(sW15 + "<Column>" + Replace(sVariable, "<", "&lt;") + "</Column>")
+        oXml.WriteLine(sW15 + "<Column bValue=""1"">" + Replace(sValue, "<", "&lt;") + "</Column>")
         If bYesUOMCol = True Then
             oXml.WriteLine(sW15 + "<Column>" + sUnit + "</Column>")
         End If

@@ -42,7 +42,8 @@ Partial Public Class Reporter
                 Try
                     Dim sGMVar As String
                     sGMVar = GeneralModelDictionary(sGMVarA)
-                    ' "(*)" becomes the port index, e.g. indGM = 2 turns Inlet(*) into Inlet(2).
+                    ' "(*)" becomes the port index, e.g. indGM = 2 turns SteamInNotes("SteamIn(*)")
+                    ' into SteamInNotes("SteamIn2").
                     sGMVar = Replace(sGMVar, "(*)", indGM.ToString)
                     Dim port As Object = blk.resolve(sGMVar)
                     If TypeOf port.value Is String Then
@@ -52,7 +53,7 @@ Partial Public Class Reporter
                         End If
                     End If
                     If TypeOf port.value Is Double Then
-                        sVarValue = FormatValue(CDbl(port))
+                        sVarValue = FormatValue(port.value)
                     End If
                     ' Set only when the port resolves; any error leaves the description without
                     ' the port value.

@@ -22,6 +22,17 @@ Public Class ReportRuleTests
     End Sub
 
     <Fact>
+    Public Sub GeneralModelIsListedForAnyFixedPortWithThePortsValue()
+        Dim folder As String = Nothing
+        ' Only the first of the two steam inlets is fixed, and its note is a number.
+        Run(False, False, True, folder, Function(model) model.Replace("value=""14.0"" units=""bar"" description=""Pressure"" fixed=""true""", "value=""14.0"" units=""bar"" description=""Pressure""").
+            Replace("kind=""string"" value=""Condensate flash""", "kind=""real"" value=""7.5"""))
+        Dim lines As String() = File.ReadAllLines(Path.Combine(folder, "UtilityPlantReport.csv"))
+        Assert.Contains("GeneralModel, GM1, Total steam in SteamIn1 (7.5), 4.0, ", lines)
+        Assert.Contains("Total steam in SteamIn1 (7.5), 4.0, ", lines)
+    End Sub
+
+    <Fact>
     Public Sub FarEndOfAConnectionIsFoundThroughAChainOfStreams()
         Dim folder As String = Nothing
         Dim reporter As Reporter = Run(False, False, False, folder)

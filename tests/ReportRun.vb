@@ -13,7 +13,8 @@ Friend Module ReportRun
     Friend Const Version As String = "Tests"
 
     Friend Function Run(excel As Boolean, html As Boolean, csv As Boolean, ByRef folder As String,
-                        Optional changeModel As Func(Of String, String) = Nothing, Optional version As String = Version) As Reporter
+                        Optional changeModel As Func(Of String, String) = Nothing, Optional version As String = Version,
+                        Optional changeHost As Action(Of AspenCustomModelerLibrary.AspenCustomModeler) = Nothing) As Reporter
         folder = Path.Combine(Path.GetTempPath(), "SelvaVik" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(folder)
         Dim model As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "UtilityPlant.xml"))
@@ -24,6 +25,7 @@ Friend Module ReportRun
         End Using
         Dim reporter As New Reporter(excel, html, csv)
         reporter.Application = New AspenCustomModelerLibrary.AspenCustomModeler(Path.Combine(folder, "UtilityPlant.xml"))
+        changeHost?.Invoke(reporter.Application)
         reporter.CreateReport(version)
         Return reporter
     End Function
