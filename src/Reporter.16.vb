@@ -26,7 +26,7 @@ Partial Public Class Reporter
             Dim ns1 As Integer = sSName.LastIndexOf(")"c)
             sSName = sSName.Substring(0, ns1 - 1)
             'add the hierarchy to the path
-            sSName.Trim()
+            sSName = sSName.Trim()
 
             stream_Name = sSName
 
@@ -176,6 +176,7 @@ Partial Public Class Reporter
                 End If
 
             Catch ex As Exception
+                sString = swo
                 Dim sERR As String = ex.Message + " in function GetPortName, BlockName: " & BlockName & " Con Name: " & kk & "     Port/.Connection(*)"
             End Try
 
@@ -323,13 +324,12 @@ Partial Public Class Reporter
                 FuncName = (FuncName & tmpListStr)
                 FuncName = TreePart + FuncName 'add the hierarchy path
                 If bYesCsvReport = True Then
-                    ' sUOM0 is still "" on the first entry, so that CSV line ends with an empty
-                    ' unit column.
+                    ' sUOM0 stays "", so the CSV line ends with an empty unit column.
                     If bYesUOMCol = True Then FuncName = FuncName + ", " + sUOM0
                     oFile.WriteLine(FuncName)
                 End If
                 Dim s1a As String = tmpListStr + sWS
-                sUOM0 = sWS + sUOM0
+                Dim sUOM1 As String = sWS + sUOM0
                 Dim CCAP1, CCAP2, CCAP2ND, row, row2 As Integer
 
                 If bYesExcelReport = True Then
@@ -339,10 +339,10 @@ Partial Public Class Reporter
                     row = 15
                     row2 = 16
                     Dim secondRow As Integer = 14
-                    CreateRow4New(sblkType1, sblkName1, sBlkFuncName, tmpListStr, sUOM0, "", CCAP1, CCAP2, CCAP2ND, row, row2, secondRow, 3)
+                    CreateRow4New(sblkType1, sblkName1, sBlkFuncName, tmpListStr, sUOM1, "", CCAP1, CCAP2, CCAP2ND, row, row2, secondRow, 3)
                 End If
 
-                WriteRow4(sblkType1, sblkName1, sBlkFuncName, s1a, sUOM0, 0)
+                WriteRow4(sblkType1, sblkName1, sBlkFuncName, s1a, sUOM1, 0)
             Next
         Catch ex As Exception
             Dim s2 As String = ex.Message + " " + str + " in ParseFuelToBurnersTableLineSum, BlockType: " & blk.TypeName

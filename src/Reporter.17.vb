@@ -40,11 +40,11 @@ Partial Public Class Reporter
                 s2 = s2 & sColItems
                 If bYesCsvReport Then oFile.WriteLine(s2)
                 p = sColItems & sWS
-                s3 = sWS + s3
-                If bYesExcelReport Then CreateRow2New(s1, sColItems, s3, "", 14, 15, 16, 14, 3)
+                Dim s3a As String = sWS + s3
+                If bYesExcelReport Then CreateRow2New(s1, sColItems, s3a, "", 14, 15, 16, 14, 3)
                 ' The table row is written whether or not the spreadsheet report is on. Only that
                 ' row gets sWS appended to the value.
-                WriteRow2B3(s1, p, s3, 0)
+                WriteRow2B3(s1, p, s3a, 0)
             Next
         Catch ex As Exception
             MsgBox("Unhandled exception: " & ex.Message & " " & str & " in ParseFuelToBurnersTableLine, BlockType: " & blk.TypeName)

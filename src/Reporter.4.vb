@@ -115,6 +115,7 @@ Partial Public Class Reporter
 
             MsgBox("Path """ & sXMLFileDir & """ is not valid. Report is not created.", vbExclamation, "Aspen Utilities Planner")
             Application.Msg("Report is not created.")
+            If bYesCsvReport Then e.Close()
             Exit Sub
         End If
         fsoXml = CreateObject("Scripting.FileSystemObject")
@@ -138,6 +139,7 @@ Partial Public Class Reporter
             End If
             MsgBox("Unable to create Report file """ & sXMLFile & """. Please make sure that specified folder exists and is writable.", vbExclamation, "Aspen Utilities Planner")
             Application.Msg("Report is not created.")
+            If bYesCsvReport Then e.Close()
             Exit Sub
         End Try
 
@@ -161,6 +163,8 @@ Partial Public Class Reporter
             Catch ex As Exception
                 MsgBox(ex.Message & ". File " & sExcelFile & " cannot be deleted. It is opened by another application!", vbExclamation, "Aspen Utilities Planner")
                 Application.Msg("XML Excel Report is not created.")
+                oXml.Close()
+                If bYesCsvReport Then e.Close()
                 Exit Sub
             End Try
 
@@ -390,7 +394,8 @@ Partial Public Class Reporter
                         Application.Msg("Excel Report is not created.")
                     End Try
                 End If
-                oBooks.Close()
+                ' After a failed SaveAs, Kill_Excel has shut Excel down and set oExcel to Nothing.
+                If Not oExcel Is Nothing Then oBooks.Close()
 
                 Marshal.ReleaseComObject(oBooks)
                 oBooks = Nothing
