@@ -1,7 +1,7 @@
-' Declarations of Excel's interop types, only the members that src/Reporter.4.vb and
-' src/Reporter.5.vb call. Nothing implements them and no class answers to the ProgId
-' "Excel.Application": Excel automation cannot run here, so CreateObject fails and the
-' report's own handling of a missing Excel runs.
+' Declarations of Excel's interop types, only the members that src/Reporter.CreateReport.vb
+' and src/Reporter.ExcelTabsAndCategory1.vb call. Nothing implements them and no class answers
+' to the ProgId "Excel.Application": Excel automation cannot run here, so CreateObject fails and
+' the report's own handling of a missing Excel runs.
 Namespace Microsoft.Office.Interop.Excel
 
     Public Interface Application
