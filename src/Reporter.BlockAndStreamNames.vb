@@ -12,11 +12,11 @@ Partial Public Class Reporter
         AllFullBlockNames.Clear()
         FullBlockNameToBlockObjkDictionary.Clear()
 
-        Dim BlockObjk As Object
+        Dim BlockObj As Object
         For Each BlockName In AllFullBlockNamesByScript
             ' An exception from resolve is not caught here, and it leaves both collections partly
             ' filled.
-            BlockObjk = oASF.resolve(BlockName)
+            BlockObj = oASF.resolve(BlockName)
 
             '11/22/2022  The following is added since not all the objects each script depends on can be resolved
             '            The error has been reported to A Plus as Q02636381 (Case Number 15518252).
@@ -24,14 +24,14 @@ Partial Public Class Reporter
             Try
                 ' A failure in UpdateVariables is swallowed and the block is still recorded, so
                 ' every resolved name gets an entry.
-                BlockObjk.UpdateVariables()
+                BlockObj.UpdateVariables()
             Catch ex As Exception
                 '11/22/2022, no errror message is displayed
             End Try
             AllFullBlockNames.Add(BlockName)
             ' Dictionary.Add throws on a repeated name, so AllFullBlockNamesByScript must hold
             ' each name only once.
-            FullBlockNameToBlockObjkDictionary.Add(BlockName, BlockObjk)
+            FullBlockNameToBlockObjkDictionary.Add(BlockName, BlockObj)
         Next
     End Sub
 
@@ -40,19 +40,19 @@ Partial Public Class Reporter
         ' call.
         FullStremNameToStreamObjDictionary.Clear()
 
-        Dim StreamObjk As Object = Nothing
+        Dim StreamObj As Object = Nothing
         For Each FullStreamName In AllFullStreamNames
             Try
-                StreamObjk = oASF.resolve(FullStreamName)
+                StreamObj = oASF.resolve(FullStreamName)
             Catch ex As Exception
-                StreamObjk = Nothing
+                StreamObj = Nothing
                 Dim msg As String = ex.Message & " in function GetAllFullStreamNamesAndStreamObjDictionary, FullStreamName: " _
                                        & FullStreamName
                 MsgBox("Unhandled exception: " & msg)
             End Try
             ' A name that does not resolve gets Nothing. A repeated stream name makes Add throw
             ' here as well.
-            FullStremNameToStreamObjDictionary.Add(FullStreamName, StreamObjk)
+            FullStremNameToStreamObjDictionary.Add(FullStreamName, StreamObj)
         Next
     End Sub
     Public Function GetAllSFullStreamNames() As List(Of String)

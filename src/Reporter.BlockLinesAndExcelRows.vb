@@ -414,7 +414,7 @@ Partial Public Class Reporter
     ''' column heading, 13 block line, 14 text, 15 value, 16 unit, 17 link and 1515 number with
     ''' decimals. Style 0 means no style and has no entry.
     ''' </summary>
-    Sub CreateExelStyles()
+    Sub CreateExcelStyles()
         oExcel.WriteLine(SL(1) & "<ss:Styles>")
         oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""2""><ss:Font ss:Bold=""1"" ss:Size=""14""/></ss:Style>")
         oExcel.WriteLine(SL(2) & "<ss:Style ss:ID=""11""><ss:Font ss:Bold=""1""/><ss:Interior ss:Color=""#D9D9D9"" ss:Pattern=""Solid""/></ss:Style>")

@@ -204,7 +204,7 @@ Partial Public Class Reporter
             ListDictionary.Add(sPowerModels, sPowerModelsList)
             ListDictionary.Add(sGeneralModels, sGeneralModelsList)
             ListDictionary.Add(sCompressors, sCompressorsList)
-            ListDictionary.Add(sSeparators, sSeperatorsList) 'ok
+            ListDictionary.Add(sSeparators, sSeparatorsList) 'ok
         Catch ex As Exception
             Dim sMsg As String = ex.Message + " In function GetCategory3Flags, ListDictionary "
             MsgBox("Unhandled exception: " & sMsg)

@@ -23,7 +23,7 @@ Partial Public Class Reporter
         DSigFig()
         oASF = Application.Simulation.Flowsheet
         oGlobal = oASF.Global
-        bfMsgTwise = False
+        bfMsgTwice = False
         Call DeletemCWorkSheetInfo() ' Deleting global worksheet variables used in CreateApsenModel
         Application.Msg("Generating Report ...")
         msTitleVariable = ""
@@ -175,7 +175,7 @@ Partial Public Class Reporter
             ' The processing instruction, styles and the "Content" sheet header must be written
             ' before any CreateRow1 call.
             Call CreateExcelProcessingInstruction()
-            Call CreateExelStyles()
+            Call CreateExcelStyles()
             Call CreateWorkSheetHeader("Content")
             Call CreateTableHeader1(384, 2)
         End If
@@ -309,7 +309,7 @@ Partial Public Class Reporter
         Dim myXslTrans As XslCompiledTransform
         myXslTrans = New XslCompiledTransform()
         Dim sXSLTFile As String
-        sXSLTFile = AUPXLSTFileDir() & "\AUPReporter.xslt"
+        sXSLTFile = AUPXSLTFileDir() & "\AUPReporter.xslt"
         myXslTrans.Load(sXSLTFile)
         Dim myXPathDoc As XPathDocument
         myXPathDoc = New XPathDocument(sXMLFile)
@@ -325,7 +325,7 @@ Partial Public Class Reporter
         blExcelFileExcelAsExcel = False
         If bYesExcelReport Then
             ' A True result skips the .xlsx conversion below.
-            blExcelFileExcelAsExcel = CheckXLSLExistAndOpen()
+            blExcelFileExcelAsExcel = CheckXLSXExistAndOpen()
         End If
 
         If bYesHtmlReport Then
@@ -401,10 +401,10 @@ Partial Public Class Reporter
                 oBooks = Nothing
 
             Catch e3 As Exception
-                ' bfMsgTwise limits this message box to one per run. It is reset at the start and
+                ' bfMsgTwice limits this message box to one per run. It is reset at the start and
                 ' end of CreateReport.
-                If bfMsgTwise = False Then
-                    bfMsgTwise = True
+                If bfMsgTwice = False Then
+                    bfMsgTwice = True
                     MsgBox("Unable to create Excel report " & "file " & sfReportExcelXLSX & ". Please check that this file is not in use.", vbExclamation, "Aspen Utilities Planner")
                 End If
                 Application.Msg("New Excel Report is not created.")
@@ -448,7 +448,7 @@ Partial Public Class Reporter
                 End Try
             End If
         End If
-        bfMsgTwise = False
+        bfMsgTwice = False
         ' Cleared at both the start and the end, so worksheet data never carries over between
         ' runs.
         Call DeletemCWorkSheetInfo()   ' Deleting global worksheet variables used in CreateApsenModel

@@ -4,7 +4,7 @@ Partial Public Class Reporter
         CreateRow1New(sTableOfContents, 11, 3)
 
         ' One link per tab, in list order; list must not be Nothing.
-        For Each sTab As String In sExelTabList
+        For Each sTab As String In sExcelTabList
             CreateRow1NewLink(sTab, 17, 3)
         Next
     End Sub

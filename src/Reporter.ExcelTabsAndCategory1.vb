@@ -1,6 +1,6 @@
 Imports AUP_Global_VB_DotNet
 Imports AspenCustomModelerLibrary
-Imports Excel
+Imports Microsoft.Office.Interop.Excel
 
 Partial Public Class Reporter
 
@@ -23,7 +23,7 @@ Partial Public Class Reporter
     ''' working folder when the simulation has no path yet. For example, "Report.xlsx" with
     ''' simulation path C:\Sim becomes C:\Sim\Report.xlsx.
     ''' </summary>
-    Public Function CheckXLSLExistAndOpen() As Boolean
+    Public Function CheckXLSXExistAndOpen() As Boolean
         Dim bChecker As Boolean
         bChecker = True
         'Create new report file
@@ -69,8 +69,8 @@ Partial Public Class Reporter
 
         Catch Exp As Exception
             '180714
-            If bfMsgTwise = False Then
-                bfMsgTwise = True
+            If bfMsgTwice = False Then
+                bfMsgTwice = True
                 MsgBox("Unable to create Excel report file " & sfReportExcelXLSX & ". Please check that this file is not in use.", MsgBoxStyle.Exclamation, "Aspen Utilities Planner")
             End If   'end   180714
             Application.Msg("New Excel Report is not created.")
@@ -82,8 +82,8 @@ Partial Public Class Reporter
 
     Public Sub GetListExcelTabs()
         'add category1
-        If bCategoryModelInputSummary = True Then sExelTabList.Add(sModelInputSummary)
-        If bCategoryOverallStreamWaterBalance = True Then sExelTabList.Add(sOverallStreamWaterBalance)
+        If bCategoryModelInputSummary = True Then sExcelTabList.Add(sModelInputSummary)
+        If bCategoryOverallStreamWaterBalance = True Then sExcelTabList.Add(sOverallStreamWaterBalance)
         'add category 2+
         Dim sListKeys As List(Of String)
         sListKeys = New List(Of String)(CategoryDictionary.Keys)
@@ -115,8 +115,8 @@ Partial Public Class Reporter
                         ' Several categories map to the same tab name, so each name is added only
                         ' once. For example, sHeaders and sSteamHeaders both give "Steam-Water
                         ' Headers".
-                        If sExelTabList.Contains(sWorkSheetString) = False Then
-                            sExelTabList.Add(sWorkSheetString)
+                        If sExcelTabList.Contains(sWorkSheetString) = False Then
+                            sExcelTabList.Add(sWorkSheetString)
                         End If
 
                     End If
@@ -296,12 +296,12 @@ Partial Public Class Reporter
         ' Close the file.
         stream_writer.Close()
     End Sub
-    ' Locate the directory where AUP_XLST.xlst template file exists.
+    ' Locate the directory where the AUPReporter.xslt template file exists.
 
-    Function AUPXLSTFileDir() As String
+    Function AUPXSLTFileDir() As String
         ' Returns "" when the registry key is missing. If the key exists without a "Bin" value,
         ' GetValue returns Nothing and so does this function.
-        AUPXLSTFileDir = ""
+        AUPXSLTFileDir = ""
 
         Dim oKeyLocSub As Microsoft.Win32.RegistryKey
         Dim AspenDir As String
@@ -311,7 +311,7 @@ Partial Public Class Reporter
         oKeyLocSub = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AspenDir, False)
 
         If Not oKeyLocSub Is Nothing Then
-            AUPXLSTFileDir = oKeyLocSub.GetValue("Bin")
+            AUPXSLTFileDir = oKeyLocSub.GetValue("Bin")
             oKeyLocSub.Close()
         End If
     End Function

@@ -69,7 +69,7 @@ Partial Public Class Reporter
     Private bYesHtmlXml As Boolean = False 'Check if output is html type for browsers
     Private bYesCategoryOverallStreamWaterBalance As Boolean = False
 
-    Private bfMsgTwise As Boolean = False
+    Private bfMsgTwice As Boolean = False
     Private msVariableOverall As String = ""
     Private msValueOverall As String = ""
     Private msUnitOverall As String = ""
@@ -185,7 +185,7 @@ Partial Public Class Reporter
 
 #Region "SustReportSheetNames"
     'List to hold excel tabs in report to be written
-    Private sExelTabList As List(Of String) = New List(Of String)
+    Private sExcelTabList As List(Of String) = New List(Of String)
 
     ''' <summary>
     ''' These 47 entries are literals, not references to the sm fields below. Renaming a model type
@@ -509,7 +509,7 @@ Partial Public Class Reporter
     Private sHeatExchangersList As List(Of String) = New List(Of String)(New String() {"AirAirExchanger", "AS_HeatEx", "Chiller", "Condenser", "Fuel_Vap", "Heater", "Heater_1", "WW_HeatEx", "SF_HeatEx", "AF_HeatEx", "FF_HeatEx", "Fuel_Heater"})
 
     ''' <summary>
-    ''' Stm_Flash is also in sSeperatorsList, so a steam flash model belongs to both the Steam Flash
+    ''' Stm_Flash is also in sSeparatorsList, so a steam flash model belongs to both the Steam Flash
     ''' and the Separators categories.
     ''' </summary>
     Private sSteamFlashList As List(Of String) = New List(Of String)(New String() {"Stm_Flash"})
@@ -521,7 +521,7 @@ Partial Public Class Reporter
     Private sCompressorsList As List(Of String) = New List(Of String)(New String() {"Compressor"})
 
     'New Sheet
-    Private sSeperatorsList As List(Of String) = New List(Of String)(New String() {"Fuel_Flash", "Stm_Flash"})
+    Private sSeparatorsList As List(Of String) = New List(Of String)(New String() {"Fuel_Flash", "Stm_Flash"})
 #End Region
 
 #Region "SheetNames"
@@ -803,7 +803,7 @@ Partial Public Class Reporter
     ''' </summary>
     Public FullStremNameToStreamObjDictionary As Dictionary(Of String, Object) = New Dictionary(Of String, Object)
 
-#Region "XMLVaraibles"
+#Region "XMLVariables"
     'XMLfile
     Private sCSVFile As String = ""
     'File path to save result
