@@ -2,7 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports System.Windows.Forms.Clipboard
 Partial Public Class Reporter
     ''' <summary>
     ''' Writes one variable of blk as a CSV line and a sheet row. indVec of 1 or more appends
@@ -22,7 +21,7 @@ Partial Public Class Reporter
         Dim sValue As String = ""
         Dim sUnit As String = ""
         Dim sDescr As String
-        Dim dblSteamFlow As Double
+        Dim dblValue As Double
         Dim iTempValue As Integer
         Dim sHeader As String = "***"
         Dim sHeader2 As String = ""
@@ -38,8 +37,8 @@ Partial Public Class Reporter
         If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
             Dim bActive As Boolean = False
             Try
-                Dim oStream = blk.resolve(str)
-                If oStream.IsActiveVariable Then bActive = True
+                Dim oVar = blk.resolve(str)
+                If oVar.IsActiveVariable Then bActive = True
             Catch ex As Exception
             End Try
             If bActive Then
@@ -87,14 +86,14 @@ Partial Public Class Reporter
             End If
         End If
         Try
-            Dim oStream = blk.resolve(str)
+            Dim oVar = blk.resolve(str)
 
             ' Inactive variables write nothing to either report.
-            If oStream.IsActiveVariable Then
-                vValue = oStream.value
+            If oVar.IsActiveVariable Then
+                vValue = oVar.value
                 If TypeOf (vValue) Is String Then
-                    sValue = oStream.value
-                    sDescr = oStream.description
+                    sValue = oVar.value
+                    sDescr = oVar.description
                     If indVec >= 1 Then
                         sDescr = sDescr + "-" + indVec.ToString
                     End If
@@ -107,7 +106,7 @@ Partial Public Class Reporter
                         sDescr = sDescr + " (" + sPortValue + ")"
                     End If
                     Try
-                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                        sUnit = CStr(oVar.Units("CurrentUnits"))
                     Catch ex As Exception
                         sUnit = ""
                     End Try
@@ -133,10 +132,9 @@ Partial Public Class Reporter
                     End If
                     ' String values ignore sPortVar; only numeric values get the " : port" part.
                     sHeader = sHeader + ", " + sValue
-                    sHeader2 = sHeader2
                 End If
                 If TypeOf (vValue) Is Double Then
-                    sDescr = oStream.description
+                    sDescr = oVar.description
                     If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
                         sDescr = "Mass flow"
                     End If
@@ -150,18 +148,18 @@ Partial Public Class Reporter
                         sDescr = sDescr + " (" + sPortValue + ")"
                     End If
                     Try
-                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                        sUnit = CStr(oVar.Units("CurrentUnits"))
                     Catch ex As Exception
                         sUnit = ""
                     End Try
                     Try
                         ' Asks for the value in the current display units to match sUnit. If that
                         ' call throws, the plain value is used.
-                        dblSteamFlow = oStream.value("CurrentUnits")
+                        dblValue = oVar.value("CurrentUnits")
                     Catch ex As Exception
-                        dblSteamFlow = oStream.value
+                        dblValue = oVar.value
                     End Try
-                    sValue = FormatValue(dblSteamFlow)
+                    sValue = FormatValue(dblValue)
                     sHeader = sDescr
                     sHeader2 = sDescr
                     If sUnit = Nothing Then
@@ -175,14 +173,13 @@ Partial Public Class Reporter
                     End If
                     If sPortVar = "" Then
                         sHeader = sHeader + ", " + sValue
-                        sHeader2 = sHeader2
                     Else
                         sHeader = sHeader + " : " + sPortVar + ", " + sValue
                         sHeader2 = sHeader2 + " : " + sPortVar
                     End If
                 End If
                 If TypeOf (vValue) Is Integer Then
-                    sDescr = oStream.description
+                    sDescr = oVar.description
                     If sBlockType = sBurner And str = "SteamIn(""SteamIn1"").F" Then
                         sDescr = "Mass flow"
                     End If
@@ -196,11 +193,11 @@ Partial Public Class Reporter
                         sDescr = sDescr + " (" + sPortValue + ")"
                     End If
                     Try
-                        sUnit = CStr(oStream.Units("CurrentUnits"))
+                        sUnit = CStr(oVar.Units("CurrentUnits"))
                     Catch ex As Exception
                         sUnit = ""
                     End Try
-                    iTempValue = oStream.value
+                    iTempValue = oVar.value
                     sValue = iTempValue.ToString
                     sHeader = sDescr
                     sHeader2 = sDescr
@@ -215,7 +212,6 @@ Partial Public Class Reporter
                     End If
                     If sPortVar = "" Then
                         sHeader = sHeader + ", " + sValue
-                        sHeader2 = sHeader2
                     Else
                         sHeader = sHeader + " : " + sPortVar + ", " + sValue
                         sHeader2 = sHeader2 + " : " + sPortVar
@@ -261,7 +257,7 @@ Partial Public Class Reporter
                     sHeader2 = sHeader2 + ": " + sValue
                     sValue = ""
                 End If
-                Dim sHeadFlow = sValue + sWS
+                Dim sValuePadded = sValue + sWS
                 sUnit = sWS + sUnit
                 ' Indents the steam inlet F, T, P and vf rows beneath the "Atomization steam"
                 ' heading.
@@ -272,7 +268,7 @@ Partial Public Class Reporter
                 ' The Excel row is created only when no worksheet info is set and bfClsYes is
                 ' False; WriteRow2B3 runs either way.
                 If bYesExcelReport And bfClsYes = False And mclsWorkSheetInfo Is Nothing Then CreateRow2New(sHeader2, sValue, sUnit, sVar, 14, 15, 16, 14, 3)
-                WriteRow2B3(sHeader2, sHeadFlow, sUnit, 0)
+                WriteRow2B3(sHeader2, sValuePadded, sUnit, 0)
 
             End If
         Catch ex As Exception
@@ -326,10 +322,9 @@ Partial Public Class Reporter
             End If
             HeaderString = sPrefix + " " + sStream + " " + sTrackName
         Else
-            HeaderString = CStr(sVariable)
+            HeaderString = sVariable
             GoTo 100
         End If
-        HeaderString = HeaderString
 100:
         Return HeaderString
     End Function
@@ -352,7 +347,6 @@ Partial Public Class Reporter
             GetIndexString = Right(sSub, lenSub - indP)
             GetIndexString = Trim(GetIndexString)
         End If
-        GetIndexString = GetIndexString
 101:
         Return GetIndexString
     End Function

@@ -6,7 +6,6 @@ Imports VB = Microsoft.VisualBasic
 Imports System.Math
 Imports System.Collections.Generic
 Imports System.Runtime.InteropServices
-Imports System.Reflection
 
 Partial Public Class Reporter
 
@@ -18,9 +17,9 @@ Partial Public Class Reporter
     Public Sub GetParseCategoryBlocks3(ByRef list As List(Of String), ByRef sCategory As String, ByRef oFile As Object)
         Dim sFlowsheet As String = "Flowsheet"
         Dim sHier As String
-        Dim sHierDummy As String
+        Dim sBlockName As String
         Dim iLastPos As Integer
-        Dim oBlockName As Object
+        Dim oBlock As Object
         Dim sTyp As Object
         Dim bOk = True
         Dim sHierFromBlock As String = ""
@@ -38,26 +37,26 @@ Partial Public Class Reporter
                 For Each sModelType As String In mlst
                     ' Every block is resolved and tested once for each model type in the list, so
                     ' the cost grows with blocks times types.
-                    For Each oObj As Object In AllFullBlockNamesByScript
-                        oBlockName = oASF.resolve(oObj)
+                    For Each oFullBlockName As Object In AllFullBlockNamesByScript
+                        oBlock = oASF.resolve(oFullBlockName)
 
-                        sTyp = oBlockName.TypeName
+                        sTyp = oBlock.TypeName
                         bOk = True
                         sHierFromBlock = ""
                         If sTyp = sModelType Then
-                            sHier = oObj
-                            sHierDummy = oObj
+                            sHier = oFullBlockName
+                            sBlockName = oFullBlockName
                             ' The block name is split at the last dot. For "A.B.P1", sHier is
-                            ' "A.B" and sHierDummy is "P1". A name with no dot gets "Flowsheet"
+                            ' "A.B" and sBlockName is "P1". A name with no dot gets "Flowsheet"
                             ' and leaves sHierFromBlock empty.
                             iLastPos = sHier.LastIndexOf("."c)
                             If iLastPos = -1 Then
                                 sHier = sFlowsheet
-                                sHierDummy = oObj
+                                sBlockName = oFullBlockName
                                 bOk = False
                             Else
                                 sHier = sHier.Remove(iLastPos)
-                                sHierDummy = sHierDummy.Substring(iLastPos + 1)
+                                sBlockName = sBlockName.Substring(iLastPos + 1)
                                 bOk = True
                             End If
                             If bOk = True Then
@@ -99,7 +98,7 @@ Partial Public Class Reporter
                             If (sTyp = "Compressor") Then
                                 Dim sFluidType As String
                                 Dim oFluidType As Object
-                                oFluidType = oBlockName.resolve("FluidType")
+                                oFluidType = oBlock.resolve("FluidType")
                                 sFluidType = oFluidType.Value
                                 If (sFluidType = "Air") Then
                                     sTyp = "Air Compressor"
@@ -108,13 +107,13 @@ Partial Public Class Reporter
                                 End If
                             End If
                             If bYesCsvReport = True Then
-                                oFile.WriteLine("Block: " + sHierDummy)
+                                oFile.WriteLine("Block: " + sBlockName)
                                 oFile.WriteLine("Hierarchy: " + sHier)
                                 oFile.WriteLine("Type: " & sTyp)
                                 oFile.WriteLine()
                             End If
                             Dim sA As String = "   "
-                            Dim sBlock As String = "Block: " + sHierDummy + sA
+                            Dim sBlock As String = "Block: " + sBlockName + sA
                             Dim sHierarchy As String = "Hierarchy: " + sHier + sA
                             Dim sBlockType As String = "Type: " & sTyp
                             msBlockName = sBlock
@@ -128,15 +127,15 @@ Partial Public Class Reporter
                             If bYesExcelReport Then
                                 If bfClsYes = True And Not (mclsWorkSheetInfo Is Nothing) Then
                                     If mclsWorkSheetInfo.sCase = sModelType Then
-                                        mclsWorkSheetInfo.oListOfBlocks.Add(oBlockName)
+                                        mclsWorkSheetInfo.oListOfBlocks.Add(oBlock)
                                         ' This runs after the CSV and XML lines were written, so
                                         ' only the worksheet lists get the dotted full name. The
                                         ' compare is case-insensitive, and top-level blocks keep
                                         ' the bare name.
                                         If StrComp(sHier, sFlowsheet, vbTextCompare) <> 0 Then
-                                            sHierDummy = sHier + "." + sHierDummy
+                                            sBlockName = sHier + "." + sBlockName
                                         End If
-                                        mclsWorkSheetInfo.sListOfBlockNames.Add(sHierDummy)
+                                        mclsWorkSheetInfo.sListOfBlockNames.Add(sBlockName)
                                         mclsWorkSheetInfo.sListOfHierarchyNames.Add(sHier)
                                         mclsWorkSheetInfo.sType = sTyp
                                     End If
@@ -181,7 +180,7 @@ Partial Public Class Reporter
                                 ' same type reuse that list.
                                 If (mclsWorkSheetInfo.sListOfBlockVarNamesOrg.Count = 0) And (lstBlockVars.Count > 0) Then
                                     For Each sName As String In lstBlockVars
-                                        If (oBlockName.resolve(sName).IsActiveVariable) Then
+                                        If (oBlock.resolve(sName).IsActiveVariable) Then
                                             mclsWorkSheetInfo.sListOfBlockVarNamesOrg.Add(sName)
                                         End If
                                     Next
@@ -215,10 +214,10 @@ Partial Public Class Reporter
                                     If lstStaticPart.Count > 0 Then
                                         For Each sTableLine As String In lstStaticPart
                                             'If the static table line has a *, ParseBlockTableLine will parse. Will not parse for other block types
-                                            ParseBlockTableLine(oBlockName, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
+                                            ParseBlockTableLine(oBlock, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
                                         Next
                                     End If
-                                    ParseBlockTableLine(oBlockName, smMultiStageTurbinenStages, "", oFile, -1, 0, "", 0, 0)
+                                    ParseBlockTableLine(oBlock, smMultiStageTurbinenStages, "", oFile, -1, 0, "", 0, 0)
                                     If lstVectorPart.Count > 0 Then
 
                                         Dim iVectorNum As Integer = lstVectorPart.Count
@@ -228,7 +227,7 @@ Partial Public Class Reporter
                                             Dim sActualName As String = ""
                                             Dim sBlockTypeName As String = sModelType
                                             Dim sObjNum = VectorVarDictionary(sBlockTypeName)
-                                            Dim oName_num = oBlockName.resolve(sObjNum)
+                                            Dim oName_num = oBlock.resolve(sObjNum)
 
                                             ' The stage count is the value of the variable named
                                             ' for this type in VectorVarDictionary. A count of
@@ -253,7 +252,7 @@ Partial Public Class Reporter
 
                                                     For iii = 0 To iVectorNum - 1
                                                         sActualName = lstVectorPart(iii).Replace("*", ii.ToString)
-                                                        ParseBlockTableLine(oBlockName, sActualName, sV2, oFile, -1, 0, "", 1, 0)
+                                                        ParseBlockTableLine(oBlock, sActualName, sV2, oFile, -1, 0, "", 1, 0)
                                                     Next
                                                 Next
                                             End If
@@ -265,10 +264,10 @@ Partial Public Class Reporter
                                     ' the templates grouped per item, then the plain variables
                                     ' last. This is the reverse of the turbine layout.
                                     If sModelType = smDriveList Then
-                                        ParseBlockTableLine(oBlockName, smDriveListNoDrives, "", oFile, -1, 0, "", 0, 0)
+                                        ParseBlockTableLine(oBlock, smDriveListNoDrives, "", oFile, -1, 0, "", 0, 0)
                                     End If
                                     If sModelType = smPumpList Then
-                                        ParseBlockTableLine(oBlockName, smPumpListNoPumps, "", oFile, -1, 0, "", 0, 0)
+                                        ParseBlockTableLine(oBlock, smPumpListNoPumps, "", oFile, -1, 0, "", 0, 0)
                                     End If
                                     Dim iVectorNum As Integer = lstVectorPart.Count
                                     If iVectorNum > 0 Then
@@ -277,7 +276,7 @@ Partial Public Class Reporter
                                             Dim sActualName As String = ""
                                             Dim sBlockTypeName As String = sModelType
                                             Dim sObjNum = VectorVarDictionary(sBlockTypeName)
-                                            Dim oObjNum = oBlockName.resolve(sObjNum)
+                                            Dim oObjNum = oBlock.resolve(sObjNum)
                                             nPrtNum = oObjNum.value
 
                                             If nPrtNum > 0 Then
@@ -288,9 +287,9 @@ Partial Public Class Reporter
                                                         ' last argument set to 1. The others are passed with
                                                         ' the one before it set to 1.
                                                         If iii = 0 Then
-                                                            ParseBlockTableLine(oBlockName, sActualName, sV2, oFile, -1, 0, "", 0, 1)
+                                                            ParseBlockTableLine(oBlock, sActualName, sV2, oFile, -1, 0, "", 0, 1)
                                                         Else
-                                                            ParseBlockTableLine(oBlockName, sActualName, sV2, oFile, -1, 0, "", 1, 0)
+                                                            ParseBlockTableLine(oBlock, sActualName, sV2, oFile, -1, 0, "", 1, 0)
                                                         End If
                                                     Next
                                                 Next ' nPrtNum
@@ -299,7 +298,7 @@ Partial Public Class Reporter
                                     End If
                                     If lstStaticPart.Count > 0 Then
                                         For Each sTableLine As String In lstStaticPart
-                                            ParseBlockTableLine(oBlockName, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
+                                            ParseBlockTableLine(oBlock, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
                                         Next
                                     End If
                                 End If
@@ -328,12 +327,12 @@ Partial Public Class Reporter
                                             Dim sV5p As String
                                             sVk = sV4.Remove(iPos)
                                             sV5p = sV5.Remove(0, iLL)
-                                            Dim oObjBlk = oBlockName.resolve(sVk)
+                                            Dim oObjBlk = oBlock.resolve(sVk)
                                             Dim sG As String
                                             Dim sPortName = ""
                                             For Each oConn As Object In oObjBlk.connection
                                                 sG = oConn.Name
-                                                sPortName = GetPortName(sG, oObj, sHierFromBlock)
+                                                sPortName = GetPortName(sG, oFullBlockName, sHierFromBlock)
                                                 If sPortName = Nothing Then sPortName = ""
                                                 ' A connection with no port name is skipped in both
                                                 ' lists together. This keeps listPortNames(n) paired
@@ -363,7 +362,7 @@ Partial Public Class Reporter
                                                 Else
                                                     sNameValue = ""
                                                 End If
-                                                ParseBlockTableLine(oBlockName, sVar1, sNameValue, oFile, -1, 0, "", 0, 0)
+                                                ParseBlockTableLine(oBlock, sVar1, sNameValue, oFile, -1, 0, "", 0, 0)
                                                 nI = nI + 1
                                             Next
                                         End If
@@ -388,12 +387,12 @@ Partial Public Class Reporter
                                                     Dim sG As String
                                                     sG = "nBurnerGroups"
                                                     Dim oHP As Object
-                                                    oHP = oBlockName.resolve(sG)
+                                                    oHP = oBlock.resolve(sG)
                                                     j = oHP.value
                                                     Dim s22 As String
                                                     For i = 1 To j
                                                         s22 = s2.Replace("*", i.ToString)
-                                                        ParseBurnersinGroupTableLine(oBlockName, s22, i, oFile)
+                                                        ParseBurnersinGroupTableLine(oBlock, s22, i, oFile)
                                                     Next
                                                 End If
 
@@ -401,12 +400,12 @@ Partial Public Class Reporter
                                                     Dim sG As String
                                                     sG = "nBurners"
                                                     Dim oHP As Object
-                                                    oHP = oBlockName.resolve(sG)
+                                                    oHP = oBlock.resolve(sG)
                                                     j = oHP.value
                                                     Dim s22 As String
                                                     For i = 1 To j
                                                         s22 = s2.Replace("*", i.ToString)
-                                                        ParseBurnerOnTableLine(oBlockName, s22, i, oFile)
+                                                        ParseBurnerOnTableLine(oBlock, s22, i, oFile)
                                                     Next
                                                 End If
 
@@ -420,7 +419,7 @@ Partial Public Class Reporter
                                                     sFuelIn = "SetFuelIn"
 
                                                     Dim oFuelIn As Object
-                                                    oFuelIn = oBlockName.resolve(sFuelIn)
+                                                    oFuelIn = oBlock.resolve(sFuelIn)
                                                     Dim oNames As List(Of String)
                                                     oNames = New List(Of String)
                                                     For Each oName As Object In oFuelIn.value
@@ -443,7 +442,7 @@ Partial Public Class Reporter
                                                     Dim dctBurnersMatchedToFuel As New Dictionary(Of String, List(Of Integer))
                                                     Dim listFuelUsedInt As New List(Of Integer)
                                                     For Each sAct As String In dctFuelMatchNum.Keys
-                                                        oFTB = oBlockName.resolve(sAct)
+                                                        oFTB = oBlock.resolve(sAct)
                                                         Dim listAffectedBurners As New List(Of Integer)
                                                         For Each iValue As Integer In oFTB.value
                                                             listAffectedBurners.Add(iValue)
@@ -494,7 +493,7 @@ Partial Public Class Reporter
 
                                                     Dim sp As String
                                                     sp = ""
-                                                    ParseFuelToBurnersTableLine(oBlockName, sp, dctFuelsAffectingBurners, oNames, oFile)
+                                                    ParseFuelToBurnersTableLine(oBlock, sp, dctFuelsAffectingBurners, oNames, oFile)
 
                                                 End If
                                             End If
@@ -502,7 +501,7 @@ Partial Public Class Reporter
                                                 Dim sActualName As String = ""
                                                 Dim sBlockTypeName As String = sModelType
                                                 Dim sObjNum = VectorVarDictionary(sBlockTypeName)
-                                                Dim oObj_num = oBlockName.resolve(sObjNum)
+                                                Dim oObj_num = oBlock.resolve(sObjNum)
                                                 Dim j1 As Integer
                                                 j1 = oObj_num.value
 
@@ -511,7 +510,7 @@ Partial Public Class Reporter
                                                 ' also passed to ParseBlockTableLine.
                                                 For jj = 1 To j1
                                                     sActualName = sV3.Replace("*", jj.ToString)
-                                                    ParseBlockTableLine(oBlockName, sActualName, "", oFile, jj, 0, "", 0, 0)
+                                                    ParseBlockTableLine(oBlock, sActualName, "", oFile, jj, 0, "", 0, 0)
                                                 Next 'jj
                                             Else
                                                 ' The "missing" message is shown only when the type
@@ -540,7 +539,7 @@ Partial Public Class Reporter
                                                     sInd = Replace(sInd, Chr(34), "")
                                                     Dim jj As Integer = 0
                                                     Try
-                                                        jj = oBlockName.resolve(sInd).value
+                                                        jj = oBlock.resolve(sInd).value
                                                     Catch ex As Exception
                                                         jj = 0
                                                     End Try
@@ -554,18 +553,18 @@ Partial Public Class Reporter
                                                             ' fail to resolve are skipped without a message.
                                                             ss1 = Replace(sg1, "(*)", i.ToString)
                                                             Try
-                                                                If oBlockName.resolve(ss1).IsActiveVariable Then ParseBlockTableLine(oBlockName, ss1, s, oFile, -1, i, sV3, 0, 0)
+                                                                If oBlock.resolve(ss1).IsActiveVariable Then ParseBlockTableLine(oBlock, ss1, s, oFile, -1, i, sV3, 0, 0)
                                                             Catch ex As Exception
                                                             End Try
                                                         Next
                                                     End If
 
                                                 Else
-                                                    ParseBlockTableLine(oBlockName, sV3, s, oFile, -1, 0, "", 0, 0)
+                                                    ParseBlockTableLine(oBlock, sV3, s, oFile, -1, 0, "", 0, 0)
                                                 End If
 
                                             Else
-                                                ParseBlockTableLine(oBlockName, sV3, s, oFile, -1, 0, "", 0, 0)
+                                                ParseBlockTableLine(oBlock, sV3, s, oFile, -1, 0, "", 0, 0)
                                             End If
                                         End If
 

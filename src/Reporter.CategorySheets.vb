@@ -62,7 +62,7 @@ Partial Public Class Reporter
         ExcelList.Clear()
         ExcelListBool.Clear()
         Dim OneResName As String
-        Dim NoList As Boolean
+        Dim bGroupFound As Boolean
         ' Cases are tested in order against the category fields, so if two fields hold the same
         ' text, only the first matching Case runs.
         Select Case sCategory
@@ -215,7 +215,7 @@ Partial Public Class Reporter
             ' Steam, Dual Fuel, Power. A model holding only steam and power demands yields False,
             ' False, True, False, True.
             For Each oneList As List(Of String) In ExcelList
-                NoList = False
+                bGroupFound = False
                 For Each OneType As String In oneList
                     ' Each type in a group is compared with the resolved type of every block until
                     ' one matches, so the cost grows as groups times types times blocks. The
@@ -225,7 +225,7 @@ Partial Public Class Reporter
 
                         If OneType = OneResName Then
 
-                            NoList = True
+                            bGroupFound = True
                             Exit For
 
                         End If
@@ -233,12 +233,12 @@ Partial Public Class Reporter
                     Next
                     ' One matching type name is enough to mark the whole group, so the group's
                     ' remaining types are skipped.
-                    If NoList Then
+                    If bGroupFound Then
                         Exit For
                     End If
                 Next
 
-                ExcelListBool.Add(NoList)
+                ExcelListBool.Add(bGroupFound)
             Next
 
         End If
@@ -252,7 +252,7 @@ Partial Public Class Reporter
     ''' </summary>
     Public Sub CreateWorkSheetUp(ByRef ExcelList As List(Of Object), ByRef listE As List(Of String), ByRef sCategory As String)
 
-        Dim sbIndex1 As String = ""
+        Dim sWorkSheetName As String = ""
         ' This chain also tests fields in order, so the first equal category field wins.
         If sCategory = sHeaders Then
             ' listE.Item(0) throws if the group is empty. The group's first type name picks the
@@ -261,101 +261,101 @@ Partial Public Class Reporter
             ' is still created with that empty title.
             Select Case listE.Item(0)
                 Case "SteamHeader"
-                    sbIndex1 = "Steam-Water Headers"
+                    sWorkSheetName = "Steam-Water Headers"
                 Case "PowerHeader"
-                    sbIndex1 = "Power Headers"
+                    sWorkSheetName = "Power Headers"
                 Case "FuelHeader"
-                    sbIndex1 = "Fuel Headers"
+                    sWorkSheetName = "Fuel Headers"
                 Case "Air_Mix"
-                    sbIndex1 = "Air Headers"
+                    sWorkSheetName = "Air Headers"
 
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sSteamHeaders Then
             Select Case listE.Item(0)
                 Case "SteamHeader"
-                    sbIndex1 = "Steam-Water Headers"
+                    sWorkSheetName = "Steam-Water Headers"
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sPowerHeaders Then
             Select Case listE.Item(0)
                 Case "PowerHeader"
-                    sbIndex1 = "Power Headers"
+                    sWorkSheetName = "Power Headers"
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sFuelHeaders Then
             Select Case listE.Item(0)
                 Case "FuelHeader"
-                    sbIndex1 = "Fuel Headers"
+                    sWorkSheetName = "Fuel Headers"
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sAirHeaders Then
             Select Case listE.Item(0)
                 Case "AirHeader", "Air_Mix"
-                    sbIndex1 = "Air Headers"
+                    sWorkSheetName = "Air Headers"
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sUtilitiesSupplies Then
             Select Case listE.Item(0)
                 Case "FeedAir"
-                    sbIndex1 = "Air Supplies"
+                    sWorkSheetName = "Air Supplies"
                 Case "FeedFuel"
-                    sbIndex1 = "Fuel Supplies"
+                    sWorkSheetName = "Fuel Supplies"
                 Case "FeedPower"
-                    sbIndex1 = "Power Supplies"
+                    sWorkSheetName = "Power Supplies"
                 Case "FeedSteam"
-                    sbIndex1 = "Steam Supplies"
+                    sWorkSheetName = "Steam Supplies"
 
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sUtilitiesSuppliesSteamWater Then
             Dim sCName As String = ""
             Select Case listE.Item(0)
                 Case "FeedSteam"
                     sCName = "FeedSteam"
-                    sbIndex1 = "Steam Supplies"
+                    sWorkSheetName = "Steam Supplies"
             End Select
             If bYesExcelReport Then
                 ' Old C-sheet info is cleared before new info is created for this single type.
                 ' Supply categories pass False here and demand categories pass True.
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, False, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, False, sCName)
                 ' bfClsYes is read right after CreateCWorkSheetInfo, so whatever state that call
                 ' leaves decides whether the standard header, table and title row are built.
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
 
@@ -364,16 +364,16 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "FeedFuel"
                     sCName = "FeedFuel"
-                    sbIndex1 = "Fuel Supplies"
+                    sWorkSheetName = "Fuel Supplies"
             End Select
             If bYesExcelReport Then
 
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, False, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, False, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesSuppliesPower Then
@@ -381,15 +381,15 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "FeedPower"
                     sCName = "FeedPower"
-                    sbIndex1 = "Power Supplies"
+                    sWorkSheetName = "Power Supplies"
             End Select
             If bYesExcelReport Then
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, False, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, False, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesSuppliesAir Then
@@ -398,50 +398,50 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "FeedAir"
                     sCName = "FeedAir"
-                    sbIndex1 = "Air Supplies"
+                    sWorkSheetName = "Air Supplies"
             End Select
             If bYesExcelReport Then
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, False, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, False, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesDemands Then
             Select Case listE.Item(0)
                 Case "DemandAir"
-                    sbIndex1 = "Air Demands"
+                    sWorkSheetName = "Air Demands"
                 Case "DemandFuel"
-                    sbIndex1 = "Fuel Demands"
+                    sWorkSheetName = "Fuel Demands"
                 Case "DemandPower"
-                    sbIndex1 = "Power Demands"
+                    sWorkSheetName = "Power Demands"
                 Case "DemandSteam"
-                    sbIndex1 = "Steam Demands"
+                    sWorkSheetName = "Steam Demands"
                 Case "Dual_Fuel_Demand"
-                    sbIndex1 = "Dual Fuel Demands"
+                    sWorkSheetName = "Dual Fuel Demands"
 
             End Select
             If bYesExcelReport Then
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         ElseIf sCategory = sUtilitiesDemandsSteamWater Then
             Dim sCName As String = ""
             Select Case listE.Item(0)
                 Case "DemandSteam"
                     sCName = "DemandSteam"
-                    sbIndex1 = "Steam Demands"
+                    sWorkSheetName = "Steam Demands"
             End Select
             If bYesExcelReport Then
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, True, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, True, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesDemandsFuel Then
@@ -449,18 +449,18 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "DemandFuel"
                     sCName = "DemandFuel"
-                    sbIndex1 = "Fuel Demands"
+                    sWorkSheetName = "Fuel Demands"
                 Case "Dual_Fuel_Demand"
                     sCName = "Dual_Fuel_Demand"
-                    sbIndex1 = "Dual Fuel Demands"
+                    sWorkSheetName = "Dual Fuel Demands"
             End Select
             If bYesExcelReport Then
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, True, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, True, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesDemandsPower Then
@@ -468,15 +468,15 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "DemandPower"
                     sCName = "DemandPower"
-                    sbIndex1 = "Power Demands"
+                    sWorkSheetName = "Power Demands"
             End Select
             If bYesExcelReport Then
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, True, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, True, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sUtilitiesDemandsAir Then
@@ -484,16 +484,16 @@ Partial Public Class Reporter
             Select Case listE.Item(0)
                 Case "DemandAir"
                     sCName = "DemandAir"
-                    sbIndex1 = "Air Demands"
+                    sWorkSheetName = "Air Demands"
             End Select
             If bYesExcelReport Then
 
                 DeletemCWorkSheetInfo()
-                CreateCWorkSheetInfo(sbIndex1, True, sCName)
+                CreateCWorkSheetInfo(sWorkSheetName, True, sCName)
                 If bfClsYes = False Then
-                    CreateWorkSheetHeader(sbIndex1)
+                    CreateWorkSheetHeader(sWorkSheetName)
                     CreateTableHeader2(256, 127, 127, 512, 2)
-                    CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                    CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
                 End If
             End If
         ElseIf sCategory = sBoilersBurners OrElse
@@ -522,15 +522,15 @@ Partial Public Class Reporter
         ElseIf sCategory = sSwitchableDrives Then
             Select Case listE.Item(0)
                 Case "DriveList"
-                    sbIndex1 = "Drive Lists"
+                    sWorkSheetName = "Drive Lists"
                 Case "PumpList"
-                    sbIndex1 = "Pump Lists"
+                    sWorkSheetName = "Pump Lists"
             End Select
             If bYesExcelReport Then
 
-                CreateWorkSheetHeader(sbIndex1)
+                CreateWorkSheetHeader(sWorkSheetName)
                 CreateTableHeader2(256, 127, 127, 512, 2)
-                CreateRow2(sbIndex1, sW0, sbIndex1, 2, 3, 1)
+                CreateRow2(sWorkSheetName, sW0, sWorkSheetName, 2, 3, 1)
             End If
         End If
 

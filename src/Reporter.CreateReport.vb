@@ -1,12 +1,10 @@
 Imports System.Xml.Xsl
 Imports System.Xml.XPath
 Imports System.IO
-Imports System.Security.AccessControl
 Imports System.Runtime.InteropServices
 
 Imports System.Text
 
-Imports System.Drawing.Color
 Imports Microsoft.Office.Interop.Excel
 
 Partial Public Class Reporter
@@ -34,8 +32,8 @@ Partial Public Class Reporter
         Dim sXMLFileDir As String
         Dim sFileName As String
 
-        Dim e As Object
-        e = Nothing
+        Dim oCsv As Object
+        oCsv = Nothing
 
 
         ibI = 0
@@ -102,11 +100,11 @@ Partial Public Class Reporter
         If bYesCsvReport Then
             fsoCsv = CreateObject("Scripting.FileSystemObject")
             If Application.Simulation.Path <> "" Then
-                scsvFile = Application.Simulation.Path & "\" & sfReportCSV
+                sCSVFile = Application.Simulation.Path & "\" & sfReportCSV
             Else
-                scsvFile = Application.WorkingFolder & "\" & sfReportCSV
+                sCSVFile = Application.WorkingFolder & "\" & sfReportCSV
             End If
-            e = fsoCsv.CreateTextFile(scsvFile, True)
+            oCsv = fsoCsv.CreateTextFile(sCSVFile, True)
         End If
 
 
@@ -115,7 +113,7 @@ Partial Public Class Reporter
 
             MsgBox("Path """ & sXMLFileDir & """ is not valid. Report is not created.", vbExclamation, "Aspen Utilities Planner")
             Application.Msg("Report is not created.")
-            If bYesCsvReport Then e.Close()
+            If bYesCsvReport Then oCsv.Close()
             Exit Sub
         End If
         fsoXml = CreateObject("Scripting.FileSystemObject")
@@ -139,7 +137,7 @@ Partial Public Class Reporter
             End If
             MsgBox("Unable to create Report file """ & sXMLFile & """. Please make sure that specified folder exists and is writable.", vbExclamation, "Aspen Utilities Planner")
             Application.Msg("Report is not created.")
-            If bYesCsvReport Then e.Close()
+            If bYesCsvReport Then oCsv.Close()
             Exit Sub
         End Try
 
@@ -164,7 +162,7 @@ Partial Public Class Reporter
                 MsgBox(ex.Message & ". File " & sExcelFile & " cannot be deleted. It is opened by another application!", vbExclamation, "Aspen Utilities Planner")
                 Application.Msg("XML Excel Report is not created.")
                 oXml.Close()
-                If bYesCsvReport Then e.Close()
+                If bYesCsvReport Then oCsv.Close()
                 Exit Sub
             End Try
 
@@ -188,8 +186,8 @@ Partial Public Class Reporter
         ' counters were reset to 0 above, so the first block is numbered 1.
         oXml.WriteLine(sW3 & "<Block" & sbIndex & ibI.ToString & """>")
         If bYesCsvReport Then
-            e.WriteLine(sReportTitle)
-            e.WriteLine()
+            oCsv.WriteLine(sReportTitle)
+            oCsv.WriteLine()
         End If
         If bYesPages Then
             miPageNum = 1
@@ -200,15 +198,15 @@ Partial Public Class Reporter
         isbI = isbI + 1
         oXml.WriteLine(sW6 & "<SubBlock" & ssbIndex & isbI.ToString & """>")
         If bYesCsvReport Then
-            e.WriteLine(GenerationTime)
-            e.WriteLine()
+            oCsv.WriteLine(GenerationTime)
+            oCsv.WriteLine()
         End If
         oXml.WriteLine(sW9 & "<Date>" & GenerationTime & "</Date>")
         sFileName = CType(Application.ActiveDocument.FullName, String)
 
         If bYesCsvReport Then
-            e.WriteLine("Model File: " & sFileName)
-            e.WriteLine()
+            oCsv.WriteLine("Model File: " & sFileName)
+            oCsv.WriteLine()
         End If
         oXml.WriteLine(sW9 & "<InputFile>" & "Model File: " & sFileName & "</InputFile>")
         Dim sModelfile As String
@@ -218,8 +216,8 @@ Partial Public Class Reporter
         sNotes = CStr(oASF.UserNotes.value)
         sNoteLine = ""
         If bYesCsvReport Then
-            e.WriteLine("Notes: " & sNotes)
-            e.WriteLine()
+            oCsv.WriteLine("Notes: " & sNotes)
+            oCsv.WriteLine()
         End If
         oXml.WriteLine(sW9 & "<Notes>" & "Notes: " & Replace(sNotes, "<", "&lt;") & "</Notes>")
         sNoteLine = "Notes: " & sNotes
@@ -249,10 +247,10 @@ Partial Public Class Reporter
             Call GetExcelTableContents
         End If
 
-        Call GetTableContents3(e)
+        Call GetTableContents3(oCsv)
 
         If bYesCsvReport Then
-            e.WriteLine()
+            oCsv.WriteLine()
         End If
 
         oXml.WriteLine(sW6 & "</SubBlock>")
@@ -266,27 +264,27 @@ Partial Public Class Reporter
         End If
 
         'This part is main block
-        Call GetParse1(e)
+        Call GetParse1(oCsv)
 
         If bYesCsvReport Then
-            e.WriteLine()
+            oCsv.WriteLine()
         End If
 
-        Call GetParse2(e)
+        Call GetParse2(oCsv)
 
         If bYesCsvReport Then
-            e.WriteLine()
+            oCsv.WriteLine()
         End If
 
-        Call GetParse3(e)
+        Call GetParse3(oCsv)
 
-        ' e is only set when bYesCsvReport is True, so every use of it stays behind this flag.
+        ' oCsv is only set when bYesCsvReport is True, so every use of it stays behind this flag.
         If bYesCsvReport Then
-            e.WriteLine()
-            e.Close()
+            oCsv.WriteLine()
+            oCsv.Close()
         End If
-        'set e to nothing in case not needed
-        e = Nothing
+        'set oCsv to nothing in case not needed
+        oCsv = Nothing
 
         oXml.WriteLine("</Report>")
         oXml.Close()

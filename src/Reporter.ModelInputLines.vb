@@ -18,10 +18,10 @@ Partial Public Class Reporter
         Dim sFirstColumn_Out As String = ""
         Dim sSecondColumn_Out As String = ""
         Dim sThirdColumn_Out As String = ""
-        Dim sprob As String = blk.GetPath
-        sThirdColumn_Out = sprob + "." + sVar
+        Dim sBlkPath As String = blk.GetPath
+        sThirdColumn_Out = sBlkPath + "." + sVar
         ' sblkName is ByRef, so the caller's value is replaced by the block path.
-        sblkName = sprob
+        sblkName = sBlkPath
         msblkName = sblkName
         If sblkTypeOld <> sblkType Then
             sblkTypeOld = sblkType
@@ -97,63 +97,62 @@ Partial Public Class Reporter
                     Dim SetFuelIn As String = "SetFuelIn"
                     Dim SetFuelInPort = blk.resolve(SetFuelIn)
                     'list of names of fuels from SetFuelIn
-                    Dim BurnerNames As New List(Of String)
+                    Dim FuelNames As New List(Of String)
                     For Each fuel In SetFuelInPort.value
-                        BurnerNames.Add(fuel)
+                        FuelNames.Add(fuel)
                     Next
                     'query  for each burnerfuel(pu) changes the variable and returns dictionary SVar and name BurnerPortFromName
                     Dim svar1 As String
                     Dim BurnerPortFromName As New Dictionary(Of String, String)
-                    For Each BurnerName In BurnerNames
+                    For Each FuelName In FuelNames
                         ' Chr(34) quotes the fuel name, e.g. fuel Gas turns "FuelToBurners(*)"
                         ' into FuelToBurners("Gas").
-                        svar1 = sVar.Replace("*", Chr(34) + BurnerName + Chr(34))
+                        svar1 = sVar.Replace("*", Chr(34) + FuelName + Chr(34))
                         If GetFixed(blk, svar1) Then
                             ' A fuel listed twice in SetFuelIn makes Add raise, which ends the
                             ' whole fuel summary in the message box below.
-                            BurnerPortFromName.Add(svar1, BurnerName)
+                            BurnerPortFromName.Add(svar1, FuelName)
                         End If
                     Next
                     'query
                     Dim PortFromBurnerNumbers As New Dictionary(Of String, List(Of Integer))
                     'dictionary for var and list of numbers
-                    Dim nl As New List(Of Integer)
+                    Dim allBurnerNumbers As New List(Of Integer)
                     For Each sv1 As String In BurnerPortFromName.Keys
                         Dim BurnerFuelIn = blk.resolve(sv1)
                         Dim l As New List(Of Integer)
                         For Each nBurner In BurnerFuelIn.value
                             l.Add(nBurner)
-                            nl.Add(nBurner)
+                            allBurnerNumbers.Add(nBurner)
                         Next
                         l.Sort()
                         PortFromBurnerNumbers.Add(sv1, l)
                     Next
 
-                    ' List of numbers in sorted nl
-                    nl.Sort()
-                    Dim distinctnl As New List(Of Integer)
-                    Dim num2 As Integer = nl.Count
-                    Dim num1 As Integer = 0
-                    For i = 0 To num2 - 1
+                    ' List of numbers in sorted allBurnerNumbers
+                    allBurnerNumbers.Sort()
+                    Dim distinctBurnerNumbers As New List(Of Integer)
+                    Dim lastBurnerNumber As Integer = 0
+                    For i = 0 To allBurnerNumbers.Count - 1
                         If i = 0 Then
-                            num1 = nl(0)
-                            distinctnl.Add(num1)
+                            lastBurnerNumber = allBurnerNumbers(0)
+                            distinctBurnerNumbers.Add(lastBurnerNumber)
                         Else
-                            If Not num1 = nl(i) Then
-                                num1 = nl(i)
-                                distinctnl.Add(num1)
+                            If Not lastBurnerNumber = allBurnerNumbers(i) Then
+                                lastBurnerNumber = allBurnerNumbers(i)
+                                distinctBurnerNumbers.Add(lastBurnerNumber)
                             End If
                         End If
                     Next
 
-                    'assign for each number all burner names (2nd column) that contains this number
+                    'assign for each number all fuel names (2nd column) that contains this number
                     Dim sVar4 As String = ""
                     Dim name4 As String = ""
                     Dim keyvalue As KeyValuePair(Of String, List(Of Integer)) = Nothing
-                    Dim dbxx As New Dictionary(Of Integer, List(Of String))
+                    Dim FuelNamesFromBurnerNumber As New Dictionary(Of Integer, List(Of String))
                     ' Inverts the fuel-to-burners map into burner-to-fuels, e.g. Gas {1,2} and Oil
                     ' {2} give 1: [Gas] and 2: [Gas, Oil].
-                    For Each num In distinctnl
+                    For Each num In distinctBurnerNumbers
                         Dim l As New List(Of String)
                         For Each keyvalue In PortFromBurnerNumbers
                             sVar4 = keyvalue.Key
@@ -163,10 +162,10 @@ Partial Public Class Reporter
                             End If
                         Next
                         If l.Count > 0 Then
-                            dbxx.Add(num, l)
+                            FuelNamesFromBurnerNumber.Add(num, l)
                         End If
                     Next
-                    ParseFuelToBurnersTableLineSum(sFirstColumn_Out, sSecondColumn_Out, blk, "", dbxx, BurnerNames, oFile)
+                    ParseFuelToBurnersTableLineSum(sFirstColumn_Out, sSecondColumn_Out, blk, "", FuelNamesFromBurnerNumber, FuelNames, oFile)
                 End If
             Catch ex As Exception
                 ' One error stops the rest of the expansion; rows already written stay.
@@ -175,7 +174,7 @@ Partial Public Class Reporter
         Else
 
             Dim VarValue As Object
-            Dim sngVarValue As String = ""
+            Dim sValue_Out As String = ""
             Dim dblVarValue As Double
             Dim intVarValue As Integer
             Dim sVar_Description As String = ""
@@ -222,21 +221,21 @@ Partial Public Class Reporter
                 End Try
                 ' A value of any other type leaves the value column empty.
                 If TypeOf VarValue Is String Then
-                    sngVarValue = CStr(VarValue)
+                    sValue_Out = CStr(VarValue)
                 End If
                 If TypeOf VarValue Is Double Then
                     dblVarValue = CDbl(VarValue)
-                    sngVarValue = FormatValue(dblVarValue)
+                    sValue_Out = FormatValue(dblVarValue)
                 End If
                 If TypeOf VarValue Is Integer Then
                     intVarValue = CInt(VarValue)
-                    sngVarValue = intVarValue.ToString
+                    sValue_Out = intVarValue.ToString
                 End If
                 If TypeOf VarValue Is Boolean Then
                     If CBool(VarValue) Then
-                        sngVarValue = "True"
+                        sValue_Out = "True"
                     Else
-                        sngVarValue = "False"
+                        sValue_Out = "False"
                     End If
                 End If
 
@@ -265,9 +264,9 @@ Partial Public Class Reporter
 
                 ' Five fields with a units column, four without.
                 If bYesUOMCol = True Then
-                    sTableLine = sFirstColumn_Out + ", " + sSecondColumn_Out + ", " + sThirdColumn_Out_VarDesc + ", " + sngVarValue + ", " + sVar_Units
+                    sTableLine = sFirstColumn_Out + ", " + sSecondColumn_Out + ", " + sThirdColumn_Out_VarDesc + ", " + sValue_Out + ", " + sVar_Units
                 Else 'bYesUOMCol = False 'UOM in the same column with Values
-                    sTableLine = sFirstColumn_Out + ", " + sSecondColumn_Out + ", " + sThirdColumn_Out_VarDesc + ", " + sngVarValue
+                    sTableLine = sFirstColumn_Out + ", " + sSecondColumn_Out + ", " + sThirdColumn_Out_VarDesc + ", " + sValue_Out
                 End If
 
                 ' The CSV line is written before the iShift and iCon changes below, so indentation
@@ -285,12 +284,12 @@ Partial Public Class Reporter
                 ' With iCon set, the value is shown after the description and the value column is
                 ' left empty.
                 If iCon <> 0 Then
-                    sThirdColumn_Out_VarDesc = sThirdColumn_Out_VarDesc + ": " + sngVarValue
-                    sngVarValue = ""
+                    sThirdColumn_Out_VarDesc = sThirdColumn_Out_VarDesc + ": " + sValue_Out
+                    sValue_Out = ""
                 End If
 
                 ' write into the excel sheet for this block
-                Dim sngVarValueExcel = sngVarValue + sWS
+                Dim sValuePadded = sValue_Out + sWS
                 sVar_Units = sWS + sVar_Units
                 If bYesExcelReport Then
                     'add a headline: type, name, var name, value, unit, path Or do it at the beginning
@@ -302,11 +301,11 @@ Partial Public Class Reporter
                     intGreenNoFill6 = 15
                     intTanNoFill1 = 16
                     intGrayNoFill3 = 14
-                    CreateRow4New(sFirstColumn_Out, sSecondColumn_Out, sThirdColumn_Out_VarDesc, sngVarValue, sVar_Units, sThirdColumn_Out, intBlueNoFill2, intOrangeNoFill5, intPinkNoFill4, intGreenNoFill6, intTanNoFill1, intGrayNoFill3, 3)
+                    CreateRow4New(sFirstColumn_Out, sSecondColumn_Out, sThirdColumn_Out_VarDesc, sValue_Out, sVar_Units, sThirdColumn_Out, intBlueNoFill2, intOrangeNoFill5, intPinkNoFill4, intGreenNoFill6, intTanNoFill1, intGrayNoFill3, 3)
                 End If
                 'write to worksheet with current subroutine
                 'dcsvt.Ind = 0 - used for formatting in Excel
-                WriteRow4(sFirstColumn_Out, sSecondColumn_Out, sThirdColumn_Out_VarDesc, sngVarValueExcel, sVar_Units, 0)
+                WriteRow4(sFirstColumn_Out, sSecondColumn_Out, sThirdColumn_Out_VarDesc, sValuePadded, sVar_Units, 0)
 
             Catch ex As Exception
                 MsgBox("Unhandled exception: " + ex.Message + " In function ParseBlockTableLine1 " + sVar + " " + blk.Name + " " + blk.TypeName)

@@ -123,22 +123,21 @@ Partial Public Class Reporter
                                 If bFound Then ParseBlockTableLine1(obj, sObjectType, sObjectName, sVariableName, oFile)
                             Next
                         End If
-                        Dim strSCurveName As String = "nStages"
-                        Dim lSteamCurve As Integer = 0
+                        Dim sNStages As String = "nStages"
+                        Dim numofstages As Integer = 0
                         Try
                             ' If nStages cannot be resolved, a message is shown and the count
                             ' stays 0, so no stage rows are written.
-                            lSteamCurve = obj.resolve(strSCurveName).value
+                            numofstages = obj.resolve(sNStages).value
                         Catch ex As Exception
-                            lSteamCurve = 0
-                            Dim smsg As String = ex.Message + " In function GetObjectsCategory1 " + lSteamCurve.ToString + " " + obj.Name + " " + obj.TypeName
+                            numofstages = 0
+                            Dim smsg As String = ex.Message + " In function GetObjectsCategory1 " + numofstages.ToString + " " + obj.Name + " " + obj.TypeName
                             MsgBox("Unhandled exception: " + smsg)
                         End Try
                         ' nStages is written whether or not it is fixed.
-                        ParseBlockTableLine1(obj, sObjectType, sObjectName, strSCurveName, oFile)
+                        ParseBlockTableLine1(obj, sObjectType, sObjectName, sNStages, oFile)
                         Dim strStage As String = "Stage "
                         Dim strStageName As String = ""
-                        Dim numofstages As Integer = lSteamCurve
                         Dim numOfStageInputs As Integer = myNewList.Count
                         Dim myStageList As List(Of String) = New List(Of String)
                         If numofstages > 0 And numOfStageInputs > 0 Then
@@ -270,9 +269,9 @@ Partial Public Class Reporter
                         If sObjectType = smDriveList Then ParseBlockTableLine1(obj, sObjectType, sObjectName, smDriveListNoDrives, oFile)
                         If sObjectType = smPumpList Then ParseBlockTableLine1(obj, sObjectType, sObjectName, smPumpListNoPumps, oFile)
                         Dim bFoundVector = False
-                        Dim iDriveTug = myDriveList.Count
+                        Dim iVectorNum = myDriveList.Count
                         Dim iNumberOfDrives As Integer = 0
-                        If iDriveTug > 0 Then
+                        If iVectorNum > 0 Then
                             sListItem = myDriveList.Item(0)
 
                             Dim sParseDriveChars As String = sListItem
@@ -284,9 +283,8 @@ Partial Public Class Reporter
                                 bFoundVector = mVectorVarDictionary.ContainsKey(sObjectType)
                             End If
                             If bFoundVector Then
-                                Dim this As String = sObjectType
                                 Dim valname As String
-                                valname = mVectorVarDictionary.Item(this)
+                                valname = mVectorVarDictionary.Item(sObjectType)
                                 iNumberOfDrives = CInt(obj.resolve(valname).value)
                             End If
                             If iNumberOfDrives > 0 Then
@@ -294,7 +292,7 @@ Partial Public Class Reporter
                                 ' units and items A(*) and B(*), the order is A(1), B(1), A(2),
                                 ' B(2).
                                 For jj = 1 To iNumberOfDrives
-                                    For ii = 0 To iDriveTug - 1
+                                    For ii = 0 To iVectorNum - 1
                                         sListItem = myDriveList.Item(ii)
                                         sVariableName = sListItem.Replace("*", jj.ToString)
                                         bFound = GetFixed(obj, sVariableName)
@@ -397,13 +395,13 @@ Partial Public Class Reporter
                             End If
 
                         ElseIf sObjectType = "MultiStageTurbine" And (sListItem = "SteamOut(""Extr*"").F" Or sListItem = "SteamIn(""Ind*"").F" Or sListItem = "ConstEff(*)") Then
-                            Dim strSCurveName As String = "nStages"
-                            Dim lSteamCurve As Integer = 0
+                            Dim sNStages As String = "nStages"
+                            Dim numofstages As Integer = 0
                             Try
-                                lSteamCurve = obj.resolve(strSCurveName).value
+                                numofstages = obj.resolve(sNStages).value
                             Catch ex As Exception
-                                lSteamCurve = 0
-                                Dim smsg As String = ex.Message + " In function GetObjectsCategory1 " + lSteamCurve.ToString + " " + obj.Name + " " + obj.TypeName
+                                numofstages = 0
+                                Dim smsg As String = ex.Message + " In function GetObjectsCategory1 " + numofstages.ToString + " " + obj.Name + " " + obj.TypeName
                                 MsgBox("Unhandled exception: " + smsg)
                             End Try
                             If sListItem = "ConstEff(*)" Then
@@ -411,16 +409,16 @@ Partial Public Class Reporter
                                 Dim effMethodNeedsConstantEff As Boolean = GetEffMethodConstant(obj, strEffMethod)
                                 bFound = False
                                 If effMethodNeedsConstantEff Then
-                                    For iii = 1 To lSteamCurve
+                                    For iii = 1 To numofstages
                                         Dim sNewName2 = sListItem.Replace("*", iii.ToString)
                                         bFound = GetFixed(obj, sNewName2)
                                         If bFound Then ParseBlockTableLine1(obj, sObjectType, sObjectName, sNewName2, oFile, iii)
                                     Next
                                 End If
                             Else
-                                Dim stageCount As Integer = lSteamCurve - 1
+                                Dim iNumInter As Integer = numofstages - 1
                                 Dim baseInterStageType As String = "InterStageType(*)"
-                                For iii = 1 To stageCount
+                                For iii = 1 To iNumInter
                                     Dim sNewName = baseInterStageType.Replace("*", iii.ToString)
                                     Dim interType As String = GetInterStageType(obj, sNewName)
                                     bFound = False
@@ -459,9 +457,8 @@ Partial Public Class Reporter
                             ' of their vector variables.
                             Dim bFoundVector As Boolean = mVectorVarDictionary.ContainsKey(sObjectType)
                             If bFoundVector Then
-                                Dim this As String = sObjectType
                                 Dim valname As String
-                                valname = mVectorVarDictionary.Item(this)
+                                valname = mVectorVarDictionary.Item(sObjectType)
                                 Dim iNumberOfDrives As Integer = CInt(obj.resolve(valname).value)
                                 ' There is one fewer InterStageType entry than the count, because
                                 ' it sits between consecutive items.

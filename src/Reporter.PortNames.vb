@@ -200,9 +200,9 @@ Partial Public Class Reporter
     Function TraceStreamBlock(ByRef StreamF As Object, ByRef bfInF As Boolean, ByRef bfOutF As Boolean) As String
 
         Dim ConnBlPort, InTypBlk1 As Object
-        Dim bInIsS, bInIsB As Boolean
+        Dim bInIsB, bInIsS As Boolean
         Dim inStreamPath As String
-        Dim FuncName As String
+        Dim sStreamPath As String
 
         Dim outStreamPath As String
         Dim sString As String
@@ -210,27 +210,26 @@ Partial Public Class Reporter
         inStreamPath = ""
         outStreamPath = ""
 
-        FuncName = StreamF.GetPath()
+        sStreamPath = StreamF.GetPath()
 
         If bfInF = True And bfOutF = False Then
             Try
 
-                bInIsS = False
                 bInIsB = False
+                bInIsS = False
                 If StreamF.InputConnected Then
                     ConnBlPort = StreamF.InputBlockPort
                     InTypBlk1 = ConnBlPort.Parent
-                    ' Here bInIsS holds the Block test and bInIsB the Stream test.
-                    bInIsS = InTypBlk1.IsKindOf("Block")
-                    bInIsB = InTypBlk1.IsKindOf("Stream")
+                    bInIsB = InTypBlk1.IsKindOf("Block")
+                    bInIsS = InTypBlk1.IsKindOf("Stream")
                     inStreamPath = InTypBlk1.GetPath
-                    If bInIsS = True And bInIsB = False Then
+                    If bInIsB = True And bInIsS = False Then
                         sString = inStreamPath
                     Else
                         StreamF = oASF.resolve(inStreamPath)
-                        bInIsS = StreamF.IsKindOf("Block")
-                        bInIsB = StreamF.IsKindOf("Stream")
-                        If bInIsB = True And bInIsS = False Then
+                        bInIsB = StreamF.IsKindOf("Block")
+                        bInIsS = StreamF.IsKindOf("Stream")
+                        If bInIsS = True And bInIsB = False Then
                             Return TraceStreamBlock(StreamF, bfInF, bfOutF)
                         Else
                             sString = ""  'go back to original stream connection path
@@ -239,30 +238,29 @@ Partial Public Class Reporter
                 End If
             Catch ex As Exception
                 sString = ""
-                Dim sERR As String = ex.Message + " in function TraceStreamBlock, StreamIn: " + FuncName
+                Dim sERR As String = ex.Message + " in function TraceStreamBlock, StreamIn: " + sStreamPath
                 MsgBox("Unhandled exception: " + sERR)
             End Try
 
         ElseIf bfInF = False And bfOutF = True Then
             Try
 
-                Dim bInOutS As Boolean = False
                 Dim bInOutB As Boolean = False
+                Dim bInOutS As Boolean = False
 
                 If StreamF.OutputConnected Then
                     ConnBlPort = StreamF.OutputBlockPort
                     InTypBlk1 = ConnBlPort.Parent
-                    ' Here bInOutS holds the Block test and bInOutB the Stream test.
-                    bInOutS = InTypBlk1.IsKindOf("Block")
-                    bInOutB = InTypBlk1.IsKindOf("Stream")
+                    bInOutB = InTypBlk1.IsKindOf("Block")
+                    bInOutS = InTypBlk1.IsKindOf("Stream")
                     outStreamPath = InTypBlk1.GetPath
-                    If bInOutS = True And bInOutB = False Then
+                    If bInOutB = True And bInOutS = False Then
                         sString = outStreamPath
                     Else
                         StreamF = oASF.resolve(outStreamPath)
-                        bInOutS = StreamF.IsKindOf("Block")
-                        bInOutB = StreamF.IsKindOf("Stream")
-                        If bInOutB = True And bInOutS = False Then
+                        bInOutB = StreamF.IsKindOf("Block")
+                        bInOutS = StreamF.IsKindOf("Stream")
+                        If bInOutS = True And bInOutB = False Then
                             Return TraceStreamBlock(StreamF, bfInF, bfOutF)
                         Else
                             sString = ""  'go back to original stream connection path
@@ -271,7 +269,7 @@ Partial Public Class Reporter
                 End If
             Catch ex As Exception
                 sString = ""
-                Dim sERR As String = ex.Message + " in function TraceStreamBlock, StreamIn: " + FuncName
+                Dim sERR As String = ex.Message + " in function TraceStreamBlock, StreamIn: " + sStreamPath
                 MsgBox("Unhandled exception: " + sERR)
             End Try
         End If
