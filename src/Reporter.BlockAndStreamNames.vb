@@ -1,8 +1,6 @@
 Imports Microsoft.Win32
 Imports System.Runtime.InteropServices
-Imports System.Net.Sockets
 Imports System.IO
-Imports System.IO.MemoryMappedFiles
 Partial Public Class Reporter
 
 

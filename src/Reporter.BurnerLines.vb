@@ -2,7 +2,6 @@ Partial Public Class Reporter
 
 #Region "NEW Parsing Data Function, eCSVG17A"
     Sub ParseFuelToBurnersTableLine(ByRef blk As Object, ByRef str As String, ByRef IndexFuelDictionary As Dictionary(Of Integer, Generic.List(Of String)), ByRef list As List(Of String), ByRef oFile As Object)
-        Const sDelim As String = ", "
         Dim s2 As String = "***"
         Dim s1 As String = ""
         Dim s3 As String = "" 'Units
@@ -111,7 +110,6 @@ Partial Public Class Reporter
     End Sub
 
     Sub ParseBurnersinGroupTableLine(ByRef blk As Object, ByRef str As String, ByRef iI As Integer, ByRef oFile As Object)
-        Const sDelim As String = ", "
         Dim s2 As String = "***"
         Dim s1 As String = ""
         Dim s3 As String = "" 'Units

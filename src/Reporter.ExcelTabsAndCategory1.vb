@@ -427,7 +427,7 @@ Partial Public Class Reporter
             Else
                 ' A single entry that is "" marks a type with nothing to report, so it is left
                 ' out. A list with no entries would throw here, outside any Try.
-                If slist(0) <> "" Or False Then
+                If slist(0) <> "" Then
                     smModelList.Add(sModelname)
 
                 End If

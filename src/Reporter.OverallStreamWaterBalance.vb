@@ -349,7 +349,7 @@ Partial Public Class Reporter
                 sUnit = ""
             End If
 
-            If sTitle <> "" Or False Then
+            If sTitle <> "" Then
 
                 sVariableTitle = sTitle
 
@@ -358,19 +358,16 @@ Partial Public Class Reporter
                 ' The heading's CSV form fills the same columns as a value row. For example,
                 ' "Water Makeup" with unit "t/h" and no unit column gives "Water Makeup (t/h), ".
                 ' With a unit column it gives "Water Makeup, , ", and the unit goes in its own
-                ' column on each row. The two-argument If always yields its first operand here,
-                ' since a concatenation is never Nothing.
+                ' column on each row.
                 If bYesUOMCol = False Then
                     If sUnit <> "" Then
-                        sVariableTitle = If(sVariableTitle & " (" & sUnit & "), ", "")
+                        sVariableTitle = sVariableTitle & " (" & sUnit & "), "
                         sVariableTitleExcel = sVariableTitleExcel & " (" & sUnit & ")"
                     Else
-                        sVariableTitle = If(sVariableTitle & ", ", "")
-                        sVariableTitleExcel = sVariableTitleExcel
+                        sVariableTitle = sVariableTitle & ", "
                     End If
                 Else
-                    sVariableTitle = If(sVariableTitle & ", " & ", ", "")
-                    sVariableTitleExcel = sVariableTitleExcel
+                    sVariableTitle = sVariableTitle & ", " & ", "
                 End If
 
                 If bYesCsvReport Then

@@ -3,9 +3,6 @@ Option Explicit On
 
 Imports System
 Imports Microsoft.Win32
-Imports System.Data.OleDb
-Imports System.Security
-Imports System.Security.Permissions
 Partial Public Class Reporter
 
     ''' <summary>

@@ -10,7 +10,6 @@ Partial Public Class Reporter
     ''' </summary>
     Public Sub CreateWorkSheet()
 
-        Dim LengthOfBlkName As Integer
         ' These minimums equal the lengths of the default headers "Name" (4), "Hierarchy" (9) and
         ' "From"/"To" (4), so a column is never narrower than its header.
         Dim LongestBlkName As Integer = 4

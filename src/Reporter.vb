@@ -1,6 +1,5 @@
 #Region "Imports"
 Imports AspenCustomModelerLibrary
-Imports SysRichText = System.Windows.Forms.RichTextBox
 Imports Microsoft.Win32
 #End Region
 
