@@ -212,9 +212,9 @@ Partial Public Class Reporter
                                     ' count, then one "Stage n" header per stage followed by every
                                     ' template with * replaced by n.
                                     If lstStaticPart.Count > 0 Then
-                                        For Each sTableLine As String In lstStaticPart
+                                        For Each sStaticVar As String In lstStaticPart
                                             'If the static table line has a *, ParseBlockTableLine will parse. Will not parse for other block types
-                                            ParseBlockTableLine(oBlock, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
+                                            ParseBlockTableLine(oBlock, sStaticVar, sV2, oFile, -1, 0, "", 0, 0)
                                         Next
                                     End If
                                     ParseBlockTableLine(oBlock, smMultiStageTurbinenStages, "", oFile, -1, 0, "", 0, 0)
@@ -297,8 +297,8 @@ Partial Public Class Reporter
                                         End If
                                     End If
                                     If lstStaticPart.Count > 0 Then
-                                        For Each sTableLine As String In lstStaticPart
-                                            ParseBlockTableLine(oBlock, sTableLine, sV2, oFile, -1, 0, "", 0, 0)
+                                        For Each sStaticVar As String In lstStaticPart
+                                            ParseBlockTableLine(oBlock, sStaticVar, sV2, oFile, -1, 0, "", 0, 0)
                                         Next
                                     End If
                                 End If

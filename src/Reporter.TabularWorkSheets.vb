@@ -68,7 +68,7 @@ Partial Public Class Reporter
 
         Dim XMLStyle As Integer = 2
         Dim Spacer As Integer = 2
-        Dim Charweight As Integer = 0
+        Dim LinkStyle As Integer = 0
         CreateWorkSheetHeader(mclsWorkSheetInfo.sWorkSheetName)
         oExcel.WriteLine(SL(Spacer) & "<ss:Table>")
         For Each idx In Widths
@@ -79,11 +79,11 @@ Partial Public Class Reporter
         oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & mclsWorkSheetInfo.sWorkSheetName & "</ss:Data>")
         oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
 
-        Charweight = 17
+        LinkStyle = 17
         ' The cell starts at column 4 and spans columns 4 to 6. msRef is inserted inside the tag,
         ' so a non-empty msRef has to begin with a space.
         Dim Index_and_MergeAcross As String = " ss:Index=" & Chr(34) & "4" & Chr(34) & " ss:MergeAcross=" & Chr(34) & "2" & Chr(34) & " "
-        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell" & Index_and_MergeAcross & "ss:StyleID=" & Chr(34) & Charweight.ToString & Chr(34) & msRef & ">")
+        oExcel.WriteLine(SL(Spacer + 2) & "<ss:Cell" & Index_and_MergeAcross & "ss:StyleID=" & Chr(34) & LinkStyle.ToString & Chr(34) & msRef & ">")
         oExcel.WriteLine(SL(Spacer + 3) & "<ss:Data ss:Type=" & Chr(34) & "String" & Chr(34) & ">" & msCellValBack & "</ss:Data>")
         oExcel.WriteLine(SL(Spacer + 2) & "</ss:Cell>")
         oExcel.WriteLine(SL(Spacer + 1) & "</ss:Row>")

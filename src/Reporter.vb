@@ -127,8 +127,8 @@ Partial Public Class Reporter
         Dim CV As String = ""
 
         Dim FormatString As String
-        Dim IntPart As Double
-        Dim AbsPart As Double
+        Dim RoundedValue As Double
+        Dim AbsValue As Double
         Dim inDecimal As Boolean
 
         inDecimal = True
@@ -143,38 +143,38 @@ Partial Public Class Reporter
         ' back, so every later mask only lays out an already rounded number. With SigFig 4,
         ' 12345.678 becomes "1.235e+004" and then 12350.
         FormatString = New String(Convert.ToChar("#"), 1) & "." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+000"
-        IntPart = Convert.ToDouble(Format(value, FormatString))
-        AbsPart = Math.Abs(IntPart)
+        RoundedValue = Convert.ToDouble(Format(value, FormatString))
+        AbsValue = Math.Abs(RoundedValue)
 
-        ' Each branch picks its mask from the magnitude of the rounded value while IntPart keeps
+        ' Each branch picks its mask from the magnitude of the rounded value while RoundedValue keeps
         ' the sign, so -42.5 and 42.5 take the same branch.
-        If AbsPart = 0 Then
-            CV = Format(IntPart, "0.0")
-        ElseIf AbsPart < 1 / 1000.0 Then
+        If AbsValue = 0 Then
+            CV = Format(RoundedValue, "0.0")
+        ElseIf AbsValue < 1 / 1000.0 Then
             inDecimal = False
-            CV = Format(IntPart, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
-        ElseIf AbsPart < 1 Then
+            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
+        ElseIf AbsValue < 1 Then
             ' This band uses a leading "0" so 0.5 prints as "0.5", not ".5". The number of
             ' decimals here is capped at SigFig rather than SigFig-1.
-            CV = Format(IntPart, "0." & New String(Convert.ToChar("#"), SigFig))
-        ElseIf AbsPart < 10 Then
+            CV = Format(RoundedValue, "0." & New String(Convert.ToChar("#"), SigFig))
+        ElseIf AbsValue < 10 Then
             ' For 1 to 99999 the mask grows by one integer place per band and drops one decimal
             ' place, keeping the total at about SigFig digits. Math.Max keeps the decimal count
             ' from going negative when SigFig is smaller than the integer width.
-            CV = Format(IntPart, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)))
-        ElseIf AbsPart < 100 Then
-            CV = Format(IntPart, "##." & New String(Convert.ToChar("#"), Math.Max(SigFig - 2, 0)))
-        ElseIf AbsPart < 1000 Then
-            CV = Format(IntPart, "###." & New String(Convert.ToChar("#"), Math.Max(SigFig - 3, 0)))
-        ElseIf AbsPart < 10000 Then
-            CV = Format(IntPart, "####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 4, 0)))
-        ElseIf AbsPart < 100000 Then
+            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)))
+        ElseIf AbsValue < 100 Then
+            CV = Format(RoundedValue, "##." & New String(Convert.ToChar("#"), Math.Max(SigFig - 2, 0)))
+        ElseIf AbsValue < 1000 Then
+            CV = Format(RoundedValue, "###." & New String(Convert.ToChar("#"), Math.Max(SigFig - 3, 0)))
+        ElseIf AbsValue < 10000 Then
+            CV = Format(RoundedValue, "####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 4, 0)))
+        ElseIf AbsValue < 100000 Then
             ' With SigFig 4, 12350 matches this band with zero decimal places. The check below
             ' then turns it into "12350.0".
-            CV = Format(IntPart, "#####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 5, 0)))
+            CV = Format(RoundedValue, "#####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 5, 0)))
         Else
             inDecimal = False
-            CV = Format(IntPart, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
+            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
         End If
         ' Fixed-point results always carry a decimal separator. If the mask left none, as with a
         ' whole number, "0" is appended after the culture's separator, so 7 becomes "7.0".
