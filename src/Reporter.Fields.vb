@@ -839,12 +839,12 @@ Partial Public Class Reporter
     Private SL As List(Of String) = New List(Of String)(New String() {sW0, sW3, sW6, sW9, sW12, sW15, sW18, sW21})
 
     ''' <summary>
-    ''' The text is a leading space, then bIndex, then Chr(61) for = and Chr(34) for the opening
+    ''' The text is a leading space, then bIndex, then = and Chr(34) for the opening
     ''' quote. It leaves the attribute value open, so whatever follows must add the value and a
     ''' closing Chr(34). ssbIndex below is built the same way.
     ''' </summary>
-    Private sbIndex As String = " bIndex" & Chr(61) & Chr(34)
-    Private ssbIndex As String = " sbIndex" & Chr(61) & Chr(34)
+    Private sbIndex As String = " bIndex=" & Chr(34)
+    Private ssbIndex As String = " sbIndex=" & Chr(34)
 
     'Word Extraprocessing flags
     Private bfClsYes As Boolean = False

@@ -17,7 +17,7 @@ Partial Public Class Reporter
         Dim LongestToFromName As Integer = 4
         Dim nblocks As Integer = mclsWorkSheetInfo.sListOfBlockVarNames.Count
         Dim ColWidths As New List(Of Integer)
-        Dim BlkName As String = CStr(0)
+        Dim BlkName As String
         Dim Len As Integer = 0
         Dim Every As Integer
         Dim idx As Integer

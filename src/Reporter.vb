@@ -142,7 +142,7 @@ Partial Public Class Reporter
         ' Rounds to SigFig significant figures by printing in scientific form and parsing the text
         ' back, so every later mask only lays out an already rounded number. With SigFig 4,
         ' 12345.678 becomes "1.235e+004" and then 12350.
-        FormatString = New String(Convert.ToChar("#"), 1) & "." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+000"
+        FormatString = "#." & New String("#"c, Math.Max(SigFig - 1, 0)) & "e+000"
         RoundedValue = Convert.ToDouble(Format(value, FormatString))
         AbsValue = Math.Abs(RoundedValue)
 
@@ -152,29 +152,29 @@ Partial Public Class Reporter
             CV = Format(RoundedValue, "0.0")
         ElseIf AbsValue < 1 / 1000.0 Then
             inDecimal = False
-            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
+            CV = Format(RoundedValue, "#." & New String("#"c, Math.Max(SigFig - 1, 0)) & "e+00")
         ElseIf AbsValue < 1 Then
             ' This band uses a leading "0" so 0.5 prints as "0.5", not ".5". The number of
             ' decimals here is capped at SigFig rather than SigFig-1.
-            CV = Format(RoundedValue, "0." & New String(Convert.ToChar("#"), SigFig))
+            CV = Format(RoundedValue, "0." & New String("#"c, SigFig))
         ElseIf AbsValue < 10 Then
             ' For 1 to 99999 the mask grows by one integer place per band and drops one decimal
             ' place, keeping the total at about SigFig digits. Math.Max keeps the decimal count
             ' from going negative when SigFig is smaller than the integer width.
-            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)))
+            CV = Format(RoundedValue, "#." & New String("#"c, Math.Max(SigFig - 1, 0)))
         ElseIf AbsValue < 100 Then
-            CV = Format(RoundedValue, "##." & New String(Convert.ToChar("#"), Math.Max(SigFig - 2, 0)))
+            CV = Format(RoundedValue, "##." & New String("#"c, Math.Max(SigFig - 2, 0)))
         ElseIf AbsValue < 1000 Then
-            CV = Format(RoundedValue, "###." & New String(Convert.ToChar("#"), Math.Max(SigFig - 3, 0)))
+            CV = Format(RoundedValue, "###." & New String("#"c, Math.Max(SigFig - 3, 0)))
         ElseIf AbsValue < 10000 Then
-            CV = Format(RoundedValue, "####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 4, 0)))
+            CV = Format(RoundedValue, "####." & New String("#"c, Math.Max(SigFig - 4, 0)))
         ElseIf AbsValue < 100000 Then
             ' With SigFig 4, 12350 matches this band with zero decimal places. The check below
             ' then turns it into "12350.0".
-            CV = Format(RoundedValue, "#####." & New String(Convert.ToChar("#"), Math.Max(SigFig - 5, 0)))
+            CV = Format(RoundedValue, "#####." & New String("#"c, Math.Max(SigFig - 5, 0)))
         Else
             inDecimal = False
-            CV = Format(RoundedValue, "#." & New String(Convert.ToChar("#"), Math.Max(SigFig - 1, 0)) & "e+00")
+            CV = Format(RoundedValue, "#." & New String("#"c, Math.Max(SigFig - 1, 0)) & "e+00")
         End If
         ' Fixed-point results always carry a decimal separator. If the mask left none, as with a
         ' whole number, "0" is appended after the culture's separator, so 7 becomes "7.0".
